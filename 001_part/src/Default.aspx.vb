@@ -1,0 +1,3 @@
+Partial Class _Default
+    Inherits System.Web.UI.Page
+End Class

@@ -1,0 +1,4 @@
+Partial Class Diagnostic
+    Inherits System.Web.UI.Page
+
+End Class

@@ -1,0 +1,4 @@
+Partial Class New_readings
+    Inherits System.Web.UI.Page
+
+End Class
