@@ -88,7 +88,7 @@ Public Class Default_ST
             If (DataBinder.Eval(e.Row.DataItem, "Below_LCL4").ToString = "TRUE") Then
                 e.Row.BackColor = System.Drawing.Color.PeachPuff
                 color4 = "Lower Ctl Limit"
-            ElseIf DataBinder.Eval(e.Row.DataItem, "Above_UCL3").ToString = "TRUE" Then
+            ElseIf DataBinder.Eval(e.Row.DataItem, "Above_UCL4").ToString = "TRUE" Then
                 e.Row.BackColor = System.Drawing.Color.PeachPuff
                 color4 = "Upper Ctl Limit"
             End If
