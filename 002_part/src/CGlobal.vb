@@ -71,7 +71,7 @@ Public Class CGlobal
         objStreamWriter = Nothing
         Try
             If Not IO.File.Exists(FilePath) Then
-                My.Computer.FileSystem.CreateDirectory("c:\TALVITRALog")
+                My.Computer.FileSystem.CreateDirectory("c:\WGRlog")
                 objStreamWriter = IO.File.CreateText(FilePath)
                 objStreamWriter.WriteLine(LogFileName & " " & "Info-")
             Else
