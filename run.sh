@@ -18,7 +18,7 @@ SITE="${WGR_SITE:-$ROOT/site}"
 export MONO_IOMAP=all
 
 build() {
-  dotnet build "$ROOT/WGRSite.slnx" -nologo -v quiet
+  dotnet build "$ROOT/WGRSite.slnx" -nologo -v quiet -clp:ErrorsOnly
 }
 
 layout() {

@@ -9,7 +9,7 @@ Public Module TSql
     Private ReadOnly DateText As New Regex("^\s*(\d{1,2}/\d{1,2}/\d{4}|\d{4}-\d{1,2}-\d{1,2})([ T]\d{1,2}:\d{2}(:\d{2}(\.\d+)?)?(\s*[AP]M)?)?\s*$", RegexOptions.IgnoreCase)
     Private ReadOnly Prefix As New Regex("(\[?\b(TALVITRAData|WGRData)\b\]?\s*\.\s*)?\[?\bdbo\b\]?\s*\.\s*|\bsys\s*\.\s*(?=fn_varbintohexstr)", RegexOptions.IgnoreCase)
     Private ReadOnly IfExistsDrop As New Regex("IF\s+EXISTS\s*\(\s*SELECT\s+TABLE_NAME\s+FROM\s+INFORMATION_SCHEMA\.TABLES\s+WHERE\s+TABLE_NAME\s*=\s*'[^']*'\s*\)\s*DROP\s+TABLE\s+(\[?\w+\]?)", RegexOptions.IgnoreCase)
-    Private ReadOnly Token As New Regex("'(?:[^']|'')*'|\[[^\]]*\]|--[^\n]*|[A-Za-z_@#][\w@#$]*|\d+(\.\d+)?|.", RegexOptions.Singleline)
+    Private ReadOnly Token As New Regex("'(?:[^']|'')*'|\[[^\]]*\]|--[^\n]*|[A-Za-z_@#][\w@#$]*|0x[0-9A-Fa-f]*|\d+(\.\d+)?|.", RegexOptions.Singleline)
     Private ReadOnly StatementStart As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {"SELECT", "INSERT", "UPDATE", "DELETE", "DROP", "CREATE", "IF"}
 
     ''' <summary>A date or time written as text (en-US or ISO), as SQL Server reads it, else Nothing.</summary>
@@ -33,6 +33,7 @@ Public Module TSql
                 Dim d As String = AsDate(t.Substring(1, t.Length - 2))
                 If d IsNot Nothing Then t = "'" & d & "'"
             End If
+            If t.StartsWith("0x") Then t = "X'" & t.Substring(2) & "'"
             If t = "(" Then depth += 1
             If t = ")" Then depth -= 1
             Dim word As String = t.ToUpperInvariant()
