@@ -82,6 +82,8 @@ Public Class SiteFixture
     Public Sub Dispose() Implements IDisposable.Dispose
         RunScript("stop").WaitForExit(30000)
         Server.WaitForExit(10000)
+        Directory.SetCurrentDirectory(Path.GetTempPath())
+        Directory.Delete(Folder, True)
     End Sub
 End Class
 
@@ -157,7 +159,7 @@ Public Class Browser
 
     ''' <summary>The value of a text box (by its control ID within the content placeholder).</summary>
     Public Function Value(ByVal id As String) As String
-        Return Attr(Regex.Match(Html, "<input[^>]*name=""[^""]*\$" & id & """[^>]*>").Value, "value")
+        Return Attr(Regex.Match(Html, "<input[^>]*name=""([^""]*\$)?" & id & """[^>]*>").Value, "value")
     End Function
 
     ''' <summary>A grid's rows: the row's tag (for its style) and its cell texts.</summary>

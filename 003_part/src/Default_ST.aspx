@@ -1,6 +1,6 @@
 <%@ Page Language="C#" AutoEventWireup="false" MasterPageFile="~/Masterpage.master" Inherits="Default_ST" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
-    <asp:GridView ID="GridView1" runat="server" DataSourceID="wgrdata" AutoGenerateColumns="False" EnableViewState="False" DataKeyNames="NodeID">
+    <asp:GridView ID="GridView1" runat="server" DataSourceID="wgrdata" AutoGenerateColumns="False" DataKeyNames="NodeID">
         <Columns>
             <asp:BoundField DataField="NodeID" HeaderText="Device" />
             <asp:BoundField DataField="Description" HeaderText="Description" />

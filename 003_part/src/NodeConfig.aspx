@@ -11,9 +11,9 @@
         <asp:Button ID="Delete_Button" runat="server" Text="Delete" OnClientClick="return confirm('Delete these nodes and all their data?');" />
         <asp:Label ID="ErrorDisplay_Label" runat="server" ForeColor="Red" />
     </asp:Panel>
-    <asp:GridView ID="GridView1" runat="server" DataSourceID="SqlDataSource1" AutoGenerateColumns="False" DataKeyNames="NodeID" AutoGenerateEditButton="True" EnableViewState="False">
+    <asp:GridView ID="GridView1" runat="server" DataSourceID="SqlDataSource1" AutoGenerateColumns="False" DataKeyNames="NodeID" AutoGenerateEditButton="True">
         <Columns>
-            <asp:BoundField DataField="NodeID" HeaderText="NodeID" ReadOnly="True" />
+            <asp:HyperLinkField DataTextField="NodeID" HeaderText="NodeID" DataNavigateUrlFields="NodeID" DataNavigateUrlFormatString="NodeDetails.aspx?NodeID={0}" Target="_blank" />
             <asp:BoundField DataField="Description" HeaderText="Description" />
             <asp:BoundField DataField="SampleRateSec" HeaderText="Sample Rate (s)" />
             <asp:BoundField DataField="Units" HeaderText="Units" />
@@ -25,10 +25,9 @@
             <asp:BoundField DataField="Excursion_Limit" HeaderText="Excursion Limit" />
             <asp:BoundField DataField="DeviceID" HeaderText="DeviceID" />
             <asp:BoundField DataField="Precision" HeaderText="Precision" />
-            <asp:BoundField DataField="NodeDetail" HeaderText="Detail" ReadOnly="True" />
         </Columns>
     </asp:GridView>
     <asp:SqlDataSource ID="SqlDataSource1" runat="server" ConnectionString="<%$ ConnectionStrings:WGRDataConnectionString %>"
-        SelectCommand="SELECT NodeID, Description, SampleRateSec, Units, MinValue, MaxValue, LCL, UCL, SMSAlarm, Excursion_Limit, DeviceID, Precision, NodeDetail FROM NodeSettings ORDER BY NodeID"
+        SelectCommand="SELECT NodeID, Description, SampleRateSec, Units, MinValue, MaxValue, LCL, UCL, SMSAlarm, Excursion_Limit, DeviceID, Precision FROM NodeSettings ORDER BY NodeID"
         UpdateCommand="UPDATE NodeSettings SET Description = @Description, SampleRateSec = @SampleRateSec, Units = @Units, LCL = @LCL, UCL = @UCL, SMSAlarm = @SMSAlarm, Excursion_Limit = @Excursion_Limit, DeviceID = @DeviceID, Precision = @Precision WHERE NodeID = @NodeID" />
 </asp:Content>

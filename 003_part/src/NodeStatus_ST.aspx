@@ -1,6 +1,6 @@
 <%@ Page Language="C#" AutoEventWireup="false" MasterPageFile="~/Masterpage.master" Inherits="NodeStatus_ST" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
-    <asp:GridView ID="GridView1" runat="server" DataSourceID="WGRData" EnableViewState="False" />
+    <asp:GridView ID="GridView1" runat="server" DataSourceID="WGRData" />
     <asp:SqlDataSource ID="WGRData" runat="server" ConnectionString="<%$ ConnectionStrings:WGRDataConnectionString %>"
         SelectCommand="SELECT n.NodeID, n.Description, s.BatteryStatus, s.Health1 AS Temperature, s.TimeStamp FROM NodeSettings n LEFT JOIN NodeStatus s ON s.NodeID = n.NodeID AND s.TimeStamp = (SELECT MAX(t.TimeStamp) FROM NodeStatus t WHERE t.NodeID = n.NodeID) ORDER BY n.NodeID" />
 </asp:Content>
