@@ -252,8 +252,8 @@ Namespace Dundas.Charting.WebControl
         End Function
 
         Public Sub Save(ByVal path As String)
-            Using image As Bitmap = Draw()
-                image.Save(path, ImageFormat.Png)
+            Using image As Bitmap = Draw(), file As New FileStream(path, FileMode.Create)
+                image.Save(file, ImageFormat.Png)
             End Using
         End Sub
 
