@@ -65,6 +65,15 @@ Public Class HistoryPageTests
         Assert.Equal({"50", "50", "51"}, Column(b, 0))
         Assert.Equal({"15", "25", "5"}, Column(b, 2).OrderBy(Function(x) x).ToArray())
         Assert.Contains("Hist 51", Query("NodeStatus2.aspx", "51", "Export_Button").Html)
+        Dim batch As New Text.StringBuilder
+        For i As Integer = 0 To 24
+            batch.AppendLine("INSERT INTO NodeStatus (NodeID, TimeStamp, BatteryStatus, Health1) VALUES (53, '2026-01-01 00:" & i.ToString("00") & ":00', 3.3, 20)")
+        Next
+        Site.Sql(batch.ToString())
+        b = Query("NodeStatus2.aspx", "53")
+        Assert.Equal(20, b.Rows().Where(Function(r) r.Item2(0) = "53").Count())
+        b.Post(Nothing, Nothing, Browser.Content & "GridView1", "Page$2")
+        Assert.Equal(5, b.Rows().Where(Function(r) r.Item2(0) = "53").Count())
         Assert.Empty(Query("NodeStatus2.aspx", "50,").Rows())
     End Sub
 

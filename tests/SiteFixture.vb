@@ -100,7 +100,6 @@ Public Class Browser
     Public Html As String = ""
     Public Url As String = ""
     Public Response As HttpResponseMessage
-    Shared DebugCount As Integer
 
     Public Sub New(ByVal site As SiteFixture)
         BaseUrl = site.BaseUrl
@@ -115,7 +114,6 @@ Public Class Browser
         Response = r
         Url = r.RequestMessage.RequestUri.ToString()
         Html = r.Content.ReadAsStringAsync().Result
-        DebugCount += 1 : IO.File.WriteAllText("/tmp/dbg/" & DebugCount & ".html", Url & vbLf & Html)
         Return Html
     End Function
 

@@ -9,12 +9,7 @@ Namespace DataSet1TableAdapters
     Public Class DataTable1TableAdapter
         <System.ComponentModel.DataObjectMethod(System.ComponentModel.DataObjectMethodType.Select, True)>
         Public Function GetData() As DataSet1.DataTable1DataTable
-            Dim table As New DataSet1.DataTable1DataTable
-            Dim sql As String = "SELECT TOP 100 r.Timestamp, r.NodeID, r.Data AS data, n.Units, n.MinValue, n.MaxValue FROM Readings r INNER JOIN NodeSettings n ON n.NodeID = r.NodeID ORDER BY r.Timestamp DESC"
-            Using adapter As New SqlDataAdapter(sql, ConfigurationManager.ConnectionStrings("WGRDataConnectionString").ConnectionString)
-                adapter.Fill(table)
-            End Using
-            Return table
+            Return ReadingsEUnits1TableAdapters.ReadingsTableAdapter.Fill(New DataSet1.DataTable1DataTable, "SELECT TOP 100 r.Timestamp, r.NodeID, r.Data AS data, n.Units, n.MinValue, n.MaxValue FROM Readings r INNER JOIN NodeSettings n ON n.NodeID = r.NodeID ORDER BY r.Timestamp DESC")
         End Function
     End Class
 End Namespace
@@ -27,8 +22,10 @@ Namespace ReadingsEUnits1TableAdapters
     Public Class ReadingsTableAdapter
         <System.ComponentModel.DataObjectMethod(System.ComponentModel.DataObjectMethodType.Select, True)>
         Public Function GetData() As ReadingsEUnits1.ReadingsDataTable
-            Dim table As New ReadingsEUnits1.ReadingsDataTable
-            Dim sql As String = "SELECT TOP 100 Timestamp, NodeID, Reading AS EReading FROM Readings_EngValue ORDER BY Timestamp DESC"
+            Return Fill(New ReadingsEUnits1.ReadingsDataTable, "SELECT TOP 100 Timestamp, NodeID, Reading AS EReading FROM Readings_EngValue ORDER BY Timestamp DESC")
+        End Function
+
+        Friend Shared Function Fill(Of T As DataTable)(ByVal table As T, ByVal sql As String) As T
             Using adapter As New SqlDataAdapter(sql, ConfigurationManager.ConnectionStrings("WGRDataConnectionString").ConnectionString)
                 adapter.Fill(table)
             End Using
