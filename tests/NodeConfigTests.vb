@@ -106,6 +106,8 @@ Public Class NodeConfigTests
         b.Post(New Dictionary(Of String, String) From {{"Offset_CheckBox", "on"}}, Nothing, "Offset_CheckBox")
         Assert.Equal("2.25", b.Value("VOffset_TextBox"))
         Assert.Equal("18.5", b.Value("ColdJunction_TextBox"))
+        b.Post(Nothing, "Close_Button")
+        Assert.Contains("window.close()", b.Html)
 
         b = Details()
         b.Post(New Dictionary(Of String, String) From {{"NodeIDTextBox", "4x1"}}, "Update_Button")
