@@ -32,7 +32,8 @@ layout() {
 
 stop() {
   for name in nginx fastcgi sqlserver; do
-    if [ -f "$RUN/$name.pid" ]; then kill "$(cat "$RUN/$name.pid")" 2>/dev/null || true; rm -f "$RUN/$name.pid"; fi
+    pid=$(cat "$RUN/$name.pid" 2>/dev/null) || continue
+    kill "$pid" 2>/dev/null || true; rm -f "$RUN/$name.pid"
   done
 }
 
@@ -59,7 +60,7 @@ start() {
 
 case "${1:-start}" in
   build) build; layout ;;
-  start) start; trap 'stop; exit 0' INT TERM; wait ;;
+  start) start; trap 'trap - INT TERM; stop; exit 0' INT TERM; wait ;;
   stop) stop ;;
   test) build; dotnet test "$ROOT/tests/Tests.vbproj" -nologo ;;
   *) echo "usage: $0 start|stop|test|build" >&2; exit 2 ;;
