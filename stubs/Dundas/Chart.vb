@@ -59,7 +59,8 @@ Namespace Dundas.Charting.WebControl
     End Class
 
     Public Class Series
-        Public Property Name As String
+        Implements INamed
+        Public Property Name As String Implements INamed.Name
         Public Property Enabled As Boolean = True
         Public Property Type As SeriesChartType = SeriesChartType.Line
         Public Property MarkerStyle As MarkerStyle = MarkerStyle.None
@@ -94,15 +95,24 @@ Namespace Dundas.Charting.WebControl
         End Function
     End Class
 
-    Public Class SeriesCollection
-        Inherits List(Of Series)
-        Private Shared ReadOnly Palette As Color() = {Color.RoyalBlue, Color.OrangeRed, Color.ForestGreen, Color.Goldenrod, Color.DarkViolet, Color.Teal, Color.Crimson, Color.SaddleBrown, Color.DeepPink, Color.SlateGray}
+    Public Interface INamed
+        ReadOnly Property Name As String
+    End Interface
 
-        Default Public Overloads ReadOnly Property Item(ByVal name As String) As Series
+    ''' <summary> A list whose items are also found by name (Nothing when none has it).</summary>
+    Public Class NamedCollection(Of T As INamed)
+        Inherits List(Of T)
+
+        Default Public Overloads ReadOnly Property Item(ByVal name As String) As T
             Get
-                Return Find(Function(s) s.Name = name)
+                Return Find(Function(x) x.Name = name)
             End Get
         End Property
+    End Class
+
+    Public Class SeriesCollection
+        Inherits NamedCollection(Of Series)
+        Private Shared ReadOnly Palette As Color() = {Color.RoyalBlue, Color.OrangeRed, Color.ForestGreen, Color.Goldenrod, Color.DarkViolet, Color.Teal, Color.Crimson, Color.SaddleBrown, Color.DeepPink, Color.SlateGray}
 
         Public Overloads Function Add(ByVal name As String) As Series
             Dim s As New Series With {.Name = name, .Color = Palette(Count Mod Palette.Length)}
@@ -131,36 +141,18 @@ Namespace Dundas.Charting.WebControl
     End Class
 
     Public Class ChartArea
-        Public Property Name As String
+        Implements INamed
+        Public Property Name As String Implements INamed.Name
         Public ReadOnly Property AxisX As New Axis
         Public ReadOnly Property AxisY As New Axis
         Public ReadOnly Property CursorX As New Cursor
         Public ReadOnly Property CursorY As New Cursor
     End Class
 
-    Public Class ChartAreaCollection
-        Inherits List(Of ChartArea)
-
-        Default Public Overloads ReadOnly Property Item(ByVal name As String) As ChartArea
-            Get
-                Return Find(Function(a) a.Name = name)
-            End Get
-        End Property
-    End Class
-
     Public Class Title
-        Public Property Name As String
+        Implements INamed
+        Public Property Name As String Implements INamed.Name
         Public Property Text As String = ""
-    End Class
-
-    Public Class TitleCollection
-        Inherits List(Of Title)
-
-        Default Public Overloads ReadOnly Property Item(ByVal name As String) As Title
-            Get
-                Return Find(Function(t) t.Name = name)
-            End Get
-        End Property
     End Class
 
     Public Class HitTestResult
@@ -179,10 +171,10 @@ Namespace Dundas.Charting.WebControl
         Public Property CallbackStateContent As CallbackStateContent
 
         <PersistenceMode(PersistenceMode.InnerProperty)>
-        Public ReadOnly Property ChartAreas As New ChartAreaCollection
+        Public ReadOnly Property ChartAreas As New NamedCollection(Of ChartArea)
 
         <PersistenceMode(PersistenceMode.InnerProperty)>
-        Public ReadOnly Property Titles As New TitleCollection
+        Public ReadOnly Property Titles As New NamedCollection(Of Title)
 
         Public ReadOnly Property Series As New SeriesCollection
 
@@ -252,14 +244,15 @@ Namespace Dundas.Charting.WebControl
         End Function
 
         Public Sub Save(ByVal path As String)
-            Using image As Bitmap = Draw(), file As New FileStream(path, FileMode.Create)
+            Using image As Bitmap = Draw(Layout()), file As New FileStream(path, FileMode.Create)
                 image.Save(file, ImageFormat.Png)
             End Using
         End Sub
 
         Protected Overrides Sub Render(ByVal writer As HtmlTextWriter)
             Dim png As String
-            Using image As Bitmap = Draw(), ms As New MemoryStream
+            Dim drawn As List(Of DrawnPoint) = Layout()
+            Using image As Bitmap = Draw(drawn), ms As New MemoryStream
                 image.Save(ms, ImageFormat.Png)
                 png = Convert.ToBase64String(ms.ToArray())
             End Using
@@ -277,7 +270,7 @@ Namespace Dundas.Charting.WebControl
             writer.RenderEndTag()
             writer.AddAttribute(HtmlTextWriterAttribute.Name, ClientID & "_map")
             writer.RenderBeginTag(HtmlTextWriterTag.Map)
-            For Each p As DrawnPoint In Layout()
+            For Each p As DrawnPoint In drawn
                 If p.Series.ToolTip = "" Then Continue For
                 Dim xy As String = CInt(p.X) & "," & CInt(p.Y)
                 writer.AddAttribute(HtmlTextWriterAttribute.Shape, "circle")
@@ -349,7 +342,7 @@ Namespace Dundas.Charting.WebControl
             Return points
         End Function
 
-        Private Function Draw() As Bitmap
+        Private Function Draw(ByVal drawn As List(Of DrawnPoint)) As Bitmap
             Dim image As New Bitmap(PixelWidth, PixelHeight)
             Dim s As Scale = GetScale()
             Dim plotWidth As Integer = PixelWidth - Left - LegendWidth, plotHeight As Integer = PixelHeight - Top - Bottom
@@ -372,7 +365,6 @@ Namespace Dundas.Charting.WebControl
                 Next
                 g.DrawRectangle(Pens.Black, Left, Top, plotWidth, plotHeight)
                 If ChartAreas.Count > 0 AndAlso ChartAreas(0).AxisY.Title <> "" Then g.DrawString(ChartAreas(0).AxisY.Title, font, Brushes.Black, 2, Top - 14)
-                Dim drawn As List(Of DrawnPoint) = Layout()
                 g.SetClip(New Rectangle(Left, Top, plotWidth + 1, plotHeight + 1))
                 For Each ser As Series In Me.Series
                     Dim mine As List(Of DrawnPoint) = drawn.FindAll(Function(p) p.Series Is ser)

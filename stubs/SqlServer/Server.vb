@@ -13,8 +13,8 @@ Imports Mono.Data.Sqlite
 Public Module Server
     Private Db As SqliteConnection
     Private ReadOnly Gate As New Object
-    Private ReadOnly Collation As Byte() = {&H9, &H4, &HD0, &H0, &H34}
-    Private ReadOnly Epoch As New DateTime(1900, 1, 1)
+    ' TDS fixed-length parameter types and their sizes.
+    Private ReadOnly FixedSizes As New Dictionary(Of Integer, Integer) From {{&H1F, 0}, {&H30, 1}, {&H32, 1}, {&H34, 2}, {&H38, 4}, {&H3A, 4}, {&H3B, 4}, {&H3C, 8}, {&H3D, 8}, {&H3E, 8}, {&H7A, 4}, {&H7F, 8}}
 
     Public Function Main(ByVal args As String()) As Integer
         If args.Length = 3 AndAlso args(0) = "send" Then
@@ -27,10 +27,9 @@ Public Module Server
         End If
         Dim isNew As Boolean = Not File.Exists(args(1))
         SqliteFunction.RegisterFunction(GetType(HexText))
-        SqliteFunction.RegisterFunction(GetType(GetDate))
         Db = New SqliteConnection("Data Source=" & args(1))
         Db.Open()
-        If isNew Then Run(TSql.Translate(File.ReadAllText(args(2))), New Dictionary(Of String, Object), Nothing)
+        If isNew Then Run(TSql.Translate(File.ReadAllText(args(2))), New Dictionary(Of String, Object), Nothing, 0)
         Dim listener As New TcpListener(IPAddress.Loopback, CInt(args(0)))
         listener.Start()
         Console.WriteLine("SQL Server stand-in listening on 127.0.0.1:" & args(0))
@@ -104,7 +103,7 @@ Public Module Server
 
     Private Sub Login(ByVal r As Tds)
         r.EnvChange(1, r.BVarChar("WGRData"), r.BVarChar("master"))
-        r.EnvChange(7, New Byte() {5}.Concat(Collation).ToArray(), New Byte() {0})
+        r.EnvChange(7, New Byte() {5}.Concat(Tds.Collation).ToArray(), New Byte() {0})
         r.EnvChange(4, r.BVarChar("4096"), r.BVarChar("4096"))
         Dim body As New Tds
         body.Byte1(1) : body.Bytes(New Byte() {&H74, 0, 0, 4}) : body.Bytes(body.BVarChar("SQL Server")) : body.Bytes(New Byte() {15, 0, 7, &HD0})
@@ -142,10 +141,9 @@ Public Module Server
     ' One parameter's TYPE_INFO and value, as SQLite values (dates as text in DateFormat).
     Private Function ReadValue(ByVal p As Byte(), ByRef pos As Integer) As Object
         Dim type As Integer = p(pos) : pos += 1
-        Dim fixedSizes As New Dictionary(Of Integer, Integer) From {{&H1F, 0}, {&H30, 1}, {&H32, 1}, {&H34, 2}, {&H38, 4}, {&H3A, 4}, {&H3B, 4}, {&H3C, 8}, {&H3D, 8}, {&H3E, 8}, {&H7A, 4}, {&H7F, 8}}
         Dim length As Integer, scale As Integer = 0
-        If fixedSizes.ContainsKey(type) Then
-            length = fixedSizes(type)
+        If FixedSizes.ContainsKey(type) Then
+            length = FixedSizes(type)
             type = If(type = &H3A OrElse type = &H3D, &H6F, If(type = &H3B OrElse type = &H3E, &H6D, If(type = &H32, &H68, &H26)))
         ElseIf type = &HA5 OrElse type = &HAD OrElse type = &HA7 OrElse type = &HAF OrElse type = &HE7 OrElse type = &HEF Then
             Dim max As Integer = BitConverter.ToUInt16(p, pos) : pos += 2
@@ -189,8 +187,8 @@ Public Module Server
                 Dim d As New Decimal(BitConverter.ToInt32(mag, 0), BitConverter.ToInt32(mag, 4), BitConverter.ToInt32(mag, 8), p(pos) = 0, CByte(scale))
                 v = CDbl(d)
             Case &H6F
-                Dim d As DateTime = If(length = 4, Epoch.AddDays(BitConverter.ToUInt16(p, pos)).AddMinutes(BitConverter.ToUInt16(p, pos + 2)),
-                                       Epoch.AddDays(BitConverter.ToInt32(p, pos)).AddMilliseconds(Math.Round(BitConverter.ToUInt32(p, pos + 4) * 10 / 3.0)))
+                Dim d As DateTime = If(length = 4, Tds.Epoch.AddDays(BitConverter.ToUInt16(p, pos)).AddMinutes(BitConverter.ToUInt16(p, pos + 2)),
+                                       Tds.Epoch.AddDays(BitConverter.ToInt32(p, pos)).AddMilliseconds(Math.Round(BitConverter.ToUInt32(p, pos + 4) * 10 / 3.0)))
                 v = d.ToString(DateFormat, CultureInfo.InvariantCulture)
             Case &H28, &H2A, &H2B
                 Dim timeLength As Integer = If(type = &H28, 0, If(scale <= 2, 3, If(scale <= 4, 4, 5)))
@@ -219,7 +217,7 @@ Public Module Server
         If doneToken = &HFD Then r.Done(&HFD, 0, 0)
     End Sub
 
-    Private Sub Run(ByVal statements As List(Of String), ByVal parameters As Dictionary(Of String, Object), ByVal r As Tds, Optional ByVal doneToken As Integer = &HFD)
+    Private Sub Run(ByVal statements As List(Of String), ByVal parameters As Dictionary(Of String, Object), ByVal r As Tds, ByVal doneToken As Integer)
         SyncLock Gate
             For Each statement As String In statements
                 Using cmd As New SqliteCommand(statement, Db)
@@ -247,15 +245,6 @@ Public Module Server
         Public Overrides Function Invoke(ByVal args As Object()) As Object
             If Not TypeOf args(0) Is Byte() Then Return DBNull.Value
             Return "0x" & BitConverter.ToString(CType(args(0), Byte())).Replace("-", "").ToLowerInvariant()
-        End Function
-    End Class
-
-    ''' <summary>GETDATE(): the local time.</summary>
-    <SqliteFunction(Name:="getdate", Arguments:=0, FuncType:=FunctionType.Scalar)>
-    Public Class GetDate
-        Inherits SqliteFunction
-        Public Overrides Function Invoke(ByVal args As Object()) As Object
-            Return DateTime.Now.ToString(DateFormat, CultureInfo.InvariantCulture)
         End Function
     End Class
 End Module

@@ -10,6 +10,7 @@ Public Module TSql
     Private ReadOnly Prefix As New Regex("(\[?\b(TALVITRAData|WGRData)\b\]?\s*\.\s*)?\[?\bdbo\b\]?\s*\.\s*|\bsys\s*\.\s*(?=fn_varbintohexstr)", RegexOptions.IgnoreCase)
     Private ReadOnly IfExistsDrop As New Regex("IF\s+EXISTS\s*\(\s*SELECT\s+TABLE_NAME\s+FROM\s+INFORMATION_SCHEMA\.TABLES\s+WHERE\s+TABLE_NAME\s*=\s*'[^']*'\s*\)\s*DROP\s+TABLE\s+(\[?\w+\]?)", RegexOptions.IgnoreCase)
     Private ReadOnly Token As New Regex("'(?:[^']|'')*'|\[[^\]]*\]|--[^\n]*|[A-Za-z_@#][\w@#$]*|0x[0-9A-Fa-f]*|\d+(\.\d+)?|.", RegexOptions.Singleline)
+    Private ReadOnly Top As New Regex("\bTOP\s*\(?\s*(\d+)\s*\)?", RegexOptions.IgnoreCase)
     Private ReadOnly StatementStart As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {"SELECT", "INSERT", "UPDATE", "DELETE", "DROP", "CREATE", "IF"}
 
     ''' <summary>A date or time written as text (en-US or ISO), as SQL Server reads it, else Nothing.</summary>
@@ -77,18 +78,17 @@ Public Module TSql
 
     ' TOP n / TOP(n) becomes LIMIT n; each arm of a UNION keeps its own limit.
     Private Function TopToLimit(ByVal text As String) As String
-        Dim top As New Regex("\bTOP\s*\(?\s*(\d+)\s*\)?", RegexOptions.IgnoreCase)
-        If Not top.IsMatch(text) Then Return text
+        If Not Top.IsMatch(text) Then Return text
         Dim arms As String() = Regex.Split(text, "(\bUNION\s+ALL\b|\bUNION\b)", RegexOptions.IgnoreCase)
         If arms.Length = 1 Then
-            Dim n As String = top.Match(text).Groups(1).Value
-            Return top.Replace(text, "", 1) & " LIMIT " & n
+            Dim n As String = Top.Match(text).Groups(1).Value
+            Return Top.Replace(text, "", 1) & " LIMIT " & n
         End If
         Dim sb As New StringBuilder
         For i As Integer = 0 To arms.Length - 1
-            Dim m As Match = top.Match(arms(i))
+            Dim m As Match = Top.Match(arms(i))
             If i Mod 2 = 0 AndAlso m.Success Then
-                sb.Append(" SELECT * FROM (" & top.Replace(arms(i), "", 1) & " LIMIT " & m.Groups(1).Value & ") ")
+                sb.Append(" SELECT * FROM (" & Top.Replace(arms(i), "", 1) & " LIMIT " & m.Groups(1).Value & ") ")
             Else
                 sb.Append(arms(i))
             End If

@@ -5,7 +5,8 @@ Imports System.Net.Sockets
 
 Public Class Tds
     Private ReadOnly Buffer As New MemoryStream
-    Private Shared ReadOnly Collation As Byte() = {&H9, &H4, &HD0, &H0, &H34}
+    Friend Shared ReadOnly Collation As Byte() = {&H9, &H4, &HD0, &H0, &H34}
+    Friend Shared ReadOnly Epoch As New DateTime(1900, 1, 1)
 
     Public ReadOnly Property Length As Integer
         Get
@@ -157,7 +158,7 @@ Public Class Tds
                 Case "date"
                     If isNull OrElse (TypeOf v Is String AndAlso CStr(v) = "") Then Byte1(0) : Return
                     Dim d As DateTime = If(TypeOf v Is DateTime, CDate(v), DateTime.Parse(CStr(v), CultureInfo.InvariantCulture))
-                    Byte1(8) : Int32((d.Date - New DateTime(1900, 1, 1)).Days) : Int32(CInt(Math.Round(d.TimeOfDay.TotalMilliseconds * 0.3)))
+                    Byte1(8) : Int32((d.Date - Epoch).Days) : Int32(CInt(Math.Round(d.TimeOfDay.TotalMilliseconds * 0.3)))
                 Case "binary"
                     If isNull Then Word(&HFFFF) : Return
                     Dim b As Byte() = If(TypeOf v Is Byte(), CType(v, Byte()), Encoding.UTF8.GetBytes(Convert.ToString(v, CultureInfo.InvariantCulture)))
