@@ -24,7 +24,7 @@ build() {
 layout() {
   rm -rf "$SITE"; mkdir -p "$SITE/bin"
   for part in 001_part 002_part 003_part; do
-    find "$ROOT/$part/src" -maxdepth 1 \( -name '*.aspx' -o -name '*.master' -o -name '*.config' -o -name '*.js' \) -exec cp {} "$SITE/" \;
+    find "$ROOT/$part/src" -maxdepth 1 \( -name '*.aspx' -o -name '*.master' -o -name '*.config' \) -exec cp {} "$SITE/" \;
     cp "$ROOT/$part/src/bin/Debug/net48/"*.dll "$SITE/bin/"
   done
   sed -i "s/127\.0\.0\.1,14330/127.0.0.1,$SQL_PORT/g" "$SITE/web.config"
