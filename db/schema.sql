@@ -36,7 +36,8 @@ CREATE TABLE SMSRecipients (
 CREATE TABLE Readings (
     NodeID int NOT NULL,
     Timestamp datetime NOT NULL,
-    Data int
+    Data int,
+    PRIMARY KEY (Timestamp, NodeID)
 )
 
 CREATE TABLE WTRReadings (

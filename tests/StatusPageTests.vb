@@ -39,6 +39,28 @@ Public Class StatusPageTests
     End Sub
 
     <Fact>
+    Public Sub DashboardListsTwentyOneDevicesAndFlagsARepeatedReadingForVerify()
+        ' 21 devices make Default_ST's duplicate check longer than 4,000 characters (sent as NTEXT).
+        For id As Integer = 300 To 360 Step 3
+            Node(id, 0, 100, 1, id)
+        Next
+        Node(302, 0, 100, 1, 300)
+        Site.Sql("UPDATE NodeSettings SET NodeConfigDetail = 'EnableVerify=True' WHERE NodeID = 302")
+        For Each minutes As Integer In {-5, -65}
+            Site.Sql("INSERT INTO WTRReadings (NodeID, TimeStamp, Reading3, Reading4, Reading5) VALUES (300, '" & DateTime.Now.AddMinutes(minutes).ToString("yyyy-MM-dd HH:mm:ss") & "', 50, 50, 7.5)")
+        Next
+        Dim b As New Browser(Site)
+        b.Open("Default_ST.aspx")
+        For id As Integer = 300 To 360 Step 3
+            Assert.Equal("Status " & id, RowOf(b, id).Item2(1))
+        Next
+        Assert.Equal("50.0    -Verify", RowOf(b, 300).Item2(3))
+        Assert.Contains("LightYellow", RowOf(b, 300).Item1)
+        Site.Sql("DELETE FROM WTRReadings WHERE NodeID = 300")
+        Site.Sql("DELETE FROM NodeSettings WHERE NodeID BETWEEN 300 AND 360")
+    End Sub
+
+    <Fact>
     Public Sub StatusListsColourErrorAndSilentNodes()
         Node(70, 0, 1, 0, 70, "WGR") : Node(71, 0, 1, 0, 71, "WGR") : Node(72, 0, 1, 0, 72, "WGR")
         Site.Sql("INSERT INTO NodeStatus (NodeID, TimeStamp, BatteryStatus, Health1, Errors) VALUES (70, '2026-12-01 10:00', 3.6, 20, 0x0000000000)")

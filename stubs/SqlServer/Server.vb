@@ -50,14 +50,20 @@ Public Module Server
                     Dim payload As Byte() = ReadMessage(stream, type)
                     If payload Is Nothing Then Exit Do
                     Dim reply As New Tds
-                    Select Case type
-                        Case &H12 : PreLogin(reply)
-                        Case &H10 : Login(reply)
-                        Case &H1 : Batch(payload, reply)
-                        Case &H3 : Rpc(payload, reply)
-                        Case &H6 : reply.Done(&HFD, &H20, 0)
-                        Case Else : reply.Done(&HFD, 0, 0)
-                    End Select
+                    Try
+                        Select Case type
+                            Case &H12 : PreLogin(reply)
+                            Case &H10 : Login(reply)
+                            Case &H1 : Batch(payload, reply)
+                            Case &H3 : Rpc(payload, reply)
+                            Case &H6 : reply.Done(&HFD, &H20, 0)
+                            Case Else : reply.Done(&HFD, 0, 0)
+                        End Select
+                    Catch ex As Exception
+                        ' A fault in one message is this client's error; the stand-in goes on serving.
+                        reply = New Tds
+                        Fail(reply, ex, "message type " & type, &HFD)
+                    End Try
                     reply.Send(stream)
                 Loop
             End Using
@@ -145,9 +151,11 @@ Public Module Server
         If FixedSizes.ContainsKey(type) Then
             length = FixedSizes(type)
             type = If(type = &H3A OrElse type = &H3D, &H6F, If(type = &H3B OrElse type = &H3E, &H6D, If(type = &H32, &H68, &H26)))
-        ElseIf type = &HA5 OrElse type = &HAD OrElse type = &HA7 OrElse type = &HAF OrElse type = &HE7 OrElse type = &HEF Then
-            Dim max As Integer = BitConverter.ToUInt16(p, pos) : pos += 2
-            If type <> &HA5 AndAlso type <> &HAD Then pos += 5
+        ElseIf type = &HA5 OrElse type = &HAD OrElse type = &HA7 OrElse type = &HAF OrElse type = &HE7 OrElse type = &HEF OrElse type = &H22 OrElse type = &H23 OrElse type = &H63 Then
+            ' IMAGE, TEXT and NTEXT (0x22, 0x23, 0x63) carry four-byte lengths.
+            Dim isLong As Boolean = type = &H22 OrElse type = &H23 OrElse type = &H63
+            Dim max As Integer = If(isLong, 0, BitConverter.ToUInt16(p, pos)) : pos += If(isLong, 4, 2)
+            If type <> &HA5 AndAlso type <> &HAD AndAlso type <> &H22 Then pos += 5
             Dim data As Byte()
             If max = &HFFFF Then
                 Dim total As Long = BitConverter.ToInt64(p, pos) : pos += 8
@@ -160,12 +168,12 @@ Public Module Server
                 Loop
                 data = ms.ToArray()
             Else
-                Dim n As Integer = BitConverter.ToUInt16(p, pos) : pos += 2
-                If n = &HFFFF Then Return DBNull.Value
+                Dim n As Integer = If(isLong, BitConverter.ToInt32(p, pos), BitConverter.ToUInt16(p, pos)) : pos += If(isLong, 4, 2)
+                If n = If(isLong, -1, &HFFFF) Then Return DBNull.Value
                 data = New Byte(n - 1) {} : Array.Copy(p, pos, data, 0, n) : pos += n
             End If
-            If type = &HA5 OrElse type = &HAD Then Return data
-            Dim text As String = If(type = &HE7 OrElse type = &HEF, Encoding.Unicode.GetString(data), Encoding.Default.GetString(data))
+            If type = &HA5 OrElse type = &HAD OrElse type = &H22 Then Return data
+            Dim text As String = If(type = &HE7 OrElse type = &HEF OrElse type = &H63, Encoding.Unicode.GetString(data), Encoding.Default.GetString(data))
             Return If(TSql.AsDate(text), CObj(text))
         Else
             If type = &H6A OrElse type = &H6C Then pos += 3 : scale = p(pos - 1)
@@ -205,16 +213,21 @@ Public Module Server
         Try
             Run(TSql.Translate(sql), parameters, r, doneToken)
         Catch ex As Exception
-            Dim message As String = ex.Message.Replace(vbCr, " ").Replace(vbLf, " ")
-            Console.Error.WriteLine("error: " & message & " in: " & sql)
-            Dim body As New Tds
-            body.Int32(50000) : body.Byte1(1) : body.Byte1(16)
-            body.Word(message.Length) : body.Bytes(Encoding.Unicode.GetBytes(message))
-            body.Bytes(body.BVarChar("127.0.0.1")) : body.Bytes(body.BVarChar("")) : body.Int32(1)
-            r.Byte1(&HAA) : r.Word(body.Length) : r.Bytes(body.ToArray())
-            r.Done(doneToken, 2, 0)
+            Fail(r, ex, sql, doneToken)
         End Try
         If doneToken = &HFD Then r.Done(&HFD, 0, 0)
+    End Sub
+
+    ' Answers the fault as an ERROR token, as SQL Server does, and logs it.
+    Private Sub Fail(ByVal r As Tds, ByVal ex As Exception, ByVal what As String, ByVal doneToken As Integer)
+        Dim message As String = ex.Message.Replace(vbCr, " ").Replace(vbLf, " ")
+        Console.Error.WriteLine("error: " & message & " in: " & what)
+        Dim body As New Tds
+        body.Int32(50000) : body.Byte1(1) : body.Byte1(16)
+        body.Word(message.Length) : body.Bytes(Encoding.Unicode.GetBytes(message))
+        body.Bytes(body.BVarChar("127.0.0.1")) : body.Bytes(body.BVarChar("")) : body.Int32(1)
+        r.Byte1(&HAA) : r.Word(body.Length) : r.Bytes(body.ToArray())
+        r.Done(doneToken, 2, 0)
     End Sub
 
     Private Sub Run(ByVal statements As List(Of String), ByVal parameters As Dictionary(Of String, Object), ByVal r As Tds, ByVal doneToken As Integer)

@@ -13,11 +13,13 @@ Public Module TSql
     Private ReadOnly Top As New Regex("\bTOP\s*\(?\s*(\d+)\s*\)?", RegexOptions.IgnoreCase)
     Private ReadOnly StatementStart As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {"SELECT", "INSERT", "UPDATE", "DELETE", "DROP", "CREATE", "IF"}
 
-    ''' <summary>A date or time written as text (en-US or ISO), as SQL Server reads it, else Nothing.</summary>
+    ''' <summary>A date or time written as text (en-US or ISO), as SQL Server reads it, else Nothing;
+    ''' text in a date's shape that is no date fails as SQL Server's conversion does.</summary>
     Public Function AsDate(ByVal text As String) As String
         Dim d As DateTime
-        If DateText.IsMatch(text) AndAlso DateTime.TryParse(text, US, DateTimeStyles.None, d) Then Return d.ToString(DateFormat, CultureInfo.InvariantCulture)
-        Return Nothing
+        If Not DateText.IsMatch(text) Then Return Nothing
+        If Not DateTime.TryParse(text, US, DateTimeStyles.None, d) Then Throw New FormatException("Conversion failed when converting date and/or time from character string.")
+        Return d.ToString(DateFormat, CultureInfo.InvariantCulture)
     End Function
 
     ''' <summary>Splits a batch into SQLite statements.</summary>
