@@ -6,7 +6,8 @@
 #   ./run.sh build   build and lay out site/ only
 # Settings (environment): WGR_HTTP_PORT (8080), WGR_SQL_PORT (14330), WGR_FCGI_PORT (9000),
 # WGR_DATA (data/, keeps the database file), WGR_RUN (run/, process ids and logs),
-# WGR_SITE (site/), WGR_NO_BUILD=1 to start without building.
+# WGR_SITE (site/), WGR_NO_BUILD=1 to start without building, WGR_SERVICES (the Windows services
+# that admin.aspx lists, from the service manager stand-in; DataCollectorService,WGRSMSService).
 set -euo pipefail
 ROOT="$(cd "$(dirname "$0")" && pwd)"
 HTTP_PORT="${WGR_HTTP_PORT:-8080}"
@@ -16,6 +17,7 @@ DATA="${WGR_DATA:-$ROOT/data}"
 RUN="${WGR_RUN:-$ROOT/run}"
 SITE="${WGR_SITE:-$ROOT/site}"
 export MONO_IOMAP=all
+export WGR_SERVICES="${WGR_SERVICES:-DataCollectorService,WGRSMSService}"
 
 build() {
   dotnet build "$ROOT/WGRSite.slnx" -nologo -v quiet -clp:ErrorsOnly
@@ -46,6 +48,12 @@ start() {
   [ "${WGR_NO_BUILD:-}" = 1 ] || build
   layout
   mkdir -p "$DATA" "$RUN/tmp"
+  # The pages' Windows folders, under the folder the site is started from: c:\WGRlog and C:\WGRLog
+  # are one folder; C:\Inetpub\wwwroot\log is served at log/.
+  mkdir -p c:/WGRlog c:/Inetpub/wwwroot/log
+  [ -e C: ] || ln -s c: C:
+  [ -e c:/WGRLog ] || ln -s WGRlog c:/WGRLog
+  ln -sfn "$PWD/c:/Inetpub/wwwroot/log" "$SITE/log"
   stop
   mono "$ROOT/stubs/SqlServer/bin/Debug/net48/SqlServerStandIn.exe" "$SQL_PORT" "$DATA/wgrdata.db" "$ROOT/db/schema.sql" > "$RUN/sqlserver.log" 2>&1 &
   echo $! > "$RUN/sqlserver.pid"

@@ -65,7 +65,7 @@ Public Class CGlobal
     End Function
 
     Public Sub Log(ByVal TextValue As String, Optional ByVal LogFileName As String = "TALVITRAWebApp", Optional ByVal ModuleName As String = "")
-        Dim FilePath As String = "c:\WGRlog\" & LogFileName & ".txt"
+        Dim FilePath As String = ("c:\WGRlog\" & LogFileName & ".txt").Replace("\"c, Path.DirectorySeparatorChar)
         Dim OldFilePath As String = "c:\WGRlog\" & LogFileName & "_old.txt"
         Dim objStreamWriter As StreamWriter
         objStreamWriter = Nothing

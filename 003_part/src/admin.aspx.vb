@@ -85,7 +85,7 @@ Partial Class admin
         Dim fi As FileInfo
 
         Dim sWgrLogDir As String = "C:\Inetpub\wwwroot"
-        di = New DirectoryInfo(sWgrLogDir & "\log")
+        di = New DirectoryInfo((sWgrLogDir & "\log").Replace("\"c, Path.DirectorySeparatorChar))
 
         ' If the folder is missing, the log list stays empty while the services are still listed.
         If (di.Exists = False) Then
@@ -155,7 +155,7 @@ Partial Class admin
         Dim fileName As String = LogFilesListBox.SelectedItem.Text
 
         If (fileName <> "") Then
-            Dim fi As FileInfo = New FileInfo(LogFilesListBox.SelectedItem.Value)
+            Dim fi As FileInfo = New FileInfo(LogFilesListBox.SelectedItem.Value.Replace("\"c, Path.DirectorySeparatorChar))
             fi.Delete()
         End If
 
