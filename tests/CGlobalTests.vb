@@ -41,6 +41,19 @@ Public Class CGlobalTests
     End Sub
 
     <Fact>
+    Public Sub SetCOMPortTakesThePortOfTheATCommandPortDevice()
+        Site.Sql("INSERT INTO SiteSettings (Sitename, COMPort) VALUES ('Port test', 'COM1')")
+        Environment.SetEnvironmentVariable("WGR_DEVICES", "Standard Serial over Bluetooth link (COM3)")
+        G.SetCOMPort()
+        Assert.Equal("COM1", CStr(Site.Sql("SELECT COMPort FROM SiteSettings WHERE Sitename = 'Port test'")))
+        Environment.SetEnvironmentVariable("WGR_DEVICES", "Standard Serial over Bluetooth link (COM3);Modem AT Command Port (COM5)")
+        G.SetCOMPort()
+        Environment.SetEnvironmentVariable("WGR_DEVICES", Nothing)
+        Assert.Equal("COM5", CStr(Site.Sql("SELECT COMPort FROM SiteSettings WHERE Sitename = 'Port test'")))
+        Site.Sql("DELETE FROM SiteSettings WHERE Sitename = 'Port test'")
+    End Sub
+
+    <Fact>
     Public Sub LogWritesItsFileOnANewMachine()
         G.Log("first line", "TestLog", "CGlobalTests")
         Dim text As String = IO.File.ReadAllText("c:\WGRlog\TestLog.txt")
