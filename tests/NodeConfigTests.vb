@@ -49,6 +49,17 @@ Public Class NodeConfigTests
     End Sub
 
     <Fact>
+    Public Sub SavingAListWhoseFirstNodeExistsUpdatesItAndInsertsTheRest()
+        Site.Sql("INSERT INTO NodeSettings (NodeID, Description, Units, MinValue, MaxValue, LCL, UCL) VALUES (7270, 'Old', 'C', 0, 10, 1, 9)")
+        Dim b As Browser = Details()
+        b.Post(New Dictionary(Of String, String) From {{"NodeIDTextBox", "7270-7272"}, {"Units", "Unit_RadioButton"}, {"NameTextBox", "Pen"}, {"Unit_TextBox", "C"},
+            {"Min_TextBox", "0"}, {"Max_TextBox", "50"}, {"LCL_TextBox", "5"}, {"UCL_TextBox", "40"}, {"Precision_TextBox", "1"}}, "Update_Button")
+        Assert.Equal("Pen", Site.Sql("SELECT Description FROM NodeSettings WHERE NodeID = 7270"))
+        Assert.Equal(2L, CLng(Site.Sql("SELECT COUNT(*) FROM NodeSettings WHERE NodeID IN (7271, 7272) AND MaxValue = 50")))
+        Site.Sql("DELETE FROM NodeSettings WHERE NodeID BETWEEN 7270 AND 7272")
+    End Sub
+
+    <Fact>
     Public Sub WtrType5StoresSlopeAndInterceptAndLoadsThemBack()
         Dim b As Browser = Details()
         b.Post(New Dictionary(Of String, String) From {{"Kind", "WTR_RadioButton"}}, Nothing, "WTR_RadioButton")

@@ -106,7 +106,7 @@ Public Class StatusPageTests
     End Sub
 
     <Fact>
-    Public Sub SmsRecipientsAreAddedOnceAndDeleted()
+    Public Sub SmsRecipientsAreAddedOnceUpdatedAndDeleted()
         Dim b As New Browser(Site)
         b.SignIn("admin", "admin", "SiteSettings.aspx")
         Dim add As New Dictionary(Of String, String) From {{Browser.Content & "AddTextBox", "5550101"}, {Browser.Content & "Name_TextBox", "Night shift"}, {Browser.Content & "Email_TextBox", "night@example.org"}}
@@ -115,10 +115,18 @@ Public Class StatusPageTests
         b.Post(New Dictionary(Of String, String) From {{Browser.Content & "AddTextBox", ""}}, Browser.Content & "AddButton")
         Assert.Equal({"5550101", "Night shift", "night@example.org"}, b.Rows("GridView2")(1).Item2.Skip(1).ToArray())
         Assert.Equal(1L, CLng(Site.Sql("SELECT COUNT(*) FROM SMSRecipients")))
+        b.Post(Nothing, Nothing, Browser.Content & "GridView2", "Edit$0")
+        Dim box As Func(Of String, String) = Function(v) Browser.Attr(Regex.Match(b.Html, "<input[^>]*value=""" & v & """[^>]*GridView2[^>]*>").Value, "name")
+        Dim update As String = Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*)&#39;,&#39;&#39;\)"">Update<").Groups(1).Value
+        b.Post(New Dictionary(Of String, String) From {{box("5550101"), "5550102"}, {box("Night shift"), "Day shift"}, {box("night@example.org"), "day@example.org"}}, Nothing, update)
+        Assert.Equal({"5550102", "Day shift", "day@example.org"}, b.Rows("GridView2")(1).Item2.Skip(1).ToArray())
+        Dim trace As String = IO.File.ReadAllText(IO.Path.Combine(Site.Folder, "c:", "WGRlog", "SiteSettings_Trace.txt"))
+        Assert.Contains("SMS Phone# before update: 5550101,Night shift", trace)
+        Assert.Contains("SMS Phone# after update: 5550102,Day shift", trace)
         Dim delete As String = Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*GridView2[^&]*)&#39;,&#39;([^&]*)&#39;\)"">Delete<").Value
         Dim m As Match = Regex.Match(delete, "&#39;([^&]*)&#39;,&#39;([^&]*)&#39;")
         b.Post(Nothing, Nothing, m.Groups(1).Value, m.Groups(2).Value)
         Assert.Equal(0L, CLng(Site.Sql("SELECT COUNT(*) FROM SMSRecipients")))
-        Assert.Contains("SMS Phone# deleted: 5550101,Night shift", IO.File.ReadAllText(IO.Path.Combine(Site.Folder, "c:", "WGRlog", "SiteSettings_Trace.txt")))
+        Assert.Contains("SMS Phone# deleted: 5550102,Day shift", IO.File.ReadAllText(IO.Path.Combine(Site.Folder, "c:", "WGRlog", "SiteSettings_Trace.txt")))
     End Sub
 End Class

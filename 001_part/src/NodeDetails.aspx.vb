@@ -581,9 +581,8 @@ Partial Public Class NodeDetails
             'need to scan through all ids and insert or update as needed.
             For NodeIDCheck = 0 To NodeIDList.Count - 1
 
-                ' updateNodeID is never reset inside the loop. Once one ID exists, every later ID
-                ' takes the update branch. A later ID missing from ExistingNodeIDList then gets
-                ' neither an update nor an insert.
+                ' Each ID takes the update branch only if it exists itself.
+                updateNodeID = False
                 If Me.globalObject.IsNodeIDExists(NodeIDList(NodeIDCheck)) Then
                     updateNodeID = True
                 End If
