@@ -66,6 +66,19 @@ Public Class ChartTests
     End Sub
 
     <Fact>
+    Public Sub UncheckingAutoScaleOpensMinAndMaxAndUpdateDrawsBetweenThem()
+        For Each page As String In {"AllNodes_Graph.aspx", "Graph_Diagnostic.aspx", "Graph_History_ST.aspx", "Graph_Bat.aspx"}
+            Dim b As Browser = Draw(page, "80,81")
+            b.Post(New Dictionary(Of String, String) From {{Browser.Content & "AutoScale_CheckBox", Nothing}}, Nothing, Browser.Content & "AutoScale_CheckBox")
+            Assert.Equal(200, CInt(b.Response.StatusCode))
+            Assert.DoesNotMatch("<input[^>]*Min_TextBox[^>]*disabled", b.Html)
+            If page <> "Graph_Bat.aspx" Then Continue For
+            b.Post(New Dictionary(Of String, String) From {{Browser.Content & "Min_TextBox", "3.2"}, {Browser.Content & "Max_TextBox", "4"}}, Browser.Content & "Update_Button")
+            Assert.Equal({"3.6", "3.4"}, Points(b).Select(Function(p) p.Item1.Split(ControlChars.Lf).Last()).ToArray())
+        Next
+    End Sub
+
+    <Fact>
     Public Sub TemperatureChartDrawsEachNodesTemperature()
         Dim b As Browser = Draw("graph_temp.aspx", "81")
         Assert.Equal({"20.0"}, Points(b).Select(Function(p) p.Item1.Split(ControlChars.Lf).Last().Trim()).ToArray())

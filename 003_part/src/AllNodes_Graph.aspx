@@ -13,8 +13,8 @@
         <br />
         <asp:CheckBox ID="AutoScale_CheckBox" runat="server" Text="Auto scale" Checked="True" AutoPostBack="True" />
         <asp:Label ID="Label3" runat="server" Text="Min/Max:" />
-        <asp:TextBox ID="Min_TextBox" runat="server" Width="60px" Enabled="False" />
-        <asp:TextBox ID="Max_TextBox" runat="server" Width="60px" Enabled="False" />
+        <asp:TextBox ID="Min_TextBox" runat="server" Width="60px" Enabled="False" Text="0" />
+        <asp:TextBox ID="Max_TextBox" runat="server" Width="60px" Enabled="False" Text="255" />
         <asp:CheckBox ID="Tooltip_CheckBox" runat="server" Text="Tool tips" AutoPostBack="True" />
         <asp:CheckBox ID="YAXISZOOM_CheckBox" runat="server" Text="Y axis zoom" AutoPostBack="True" />
         <asp:Label ID="ErrorDisplay_Label" runat="server" ForeColor="Red" />
