@@ -17,7 +17,6 @@ Namespace Microsoft.Reporting.WebForms
         Public Property ReportServerUrl As Uri
     End Class
 
-    <ParseChildren(True)>
     Public Class ReportViewer
         Inherits System.Web.UI.WebControls.WebControl
 
