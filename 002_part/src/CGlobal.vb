@@ -84,7 +84,7 @@ Public Class CGlobal
                     ' replaced because Windows file names cannot contain them.
                     Dim s1 As String = s.Replace("/", "_")
                     s1 = s1.Replace(":", "_")
-                    OldFilePath = "c:\WGRlog\" & LogFileName & "_" & s1 & ".txt"
+                    OldFilePath = ("c:\WGRlog\" & LogFileName & "_" & s1 & ".txt").Replace("\"c, Path.DirectorySeparatorChar)
                     IO.File.Move(FilePath, OldFilePath)
                     objStreamWriter = IO.File.CreateText(FilePath)
                     objStreamWriter.WriteLine(LogFileName & " " & "TALVITRAWebApp" & " " & "Info-")

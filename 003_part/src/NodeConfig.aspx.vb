@@ -279,7 +279,7 @@ Partial Class NodeConfig
                 NodeID = NodeID & ";" & e.OldValues(count)
             End If
         Next
-        globalObject.Log("NodeID value before update: " + NodeID, "NodeConfig_trace", "")
+        globalObject.Log("NodeID value before update: " + NodeID, "NodeConfig_Trace", "")
     End Sub
 
     ''' <summary>
