@@ -56,7 +56,7 @@ Public Class AdminTests
         Dim b As Browser = SignedIn()
         b.Post(New Dictionary(Of String, String) From {{Browser.Content & "StartDT_TextBox", "12/45/2040"}, {Browser.Content & "EndDT_TextBox", "12/31/2040"}}, Browser.Content & "Delete_Button")
         Assert.Equal(4L, CLng(Site.Sql("SELECT COUNT(*) FROM Readings WHERE NodeID = 95")))
-        Assert.Contains("Conversion failed when converting date and/or time from character string.", IO.File.ReadAllText(Path.Combine(Site.Folder, "c:", "WGRlog", "TALVITRAWebApp.txt")))
+        Assert.Contains("Conversion failed when converting date and/or time from character string.", IO.File.ReadAllText(Path.Combine(Site.LogFolder, "TALVITRAWebApp.txt")))
         b.Post(New Dictionary(Of String, String) From {{Browser.Content & "StartDT_TextBox", "5/1/2040"}, {Browser.Content & "EndDT_TextBox", "5/31/2040 11:59:59 PM"}}, Browser.Content & "Delete_Button")
         Assert.Equal(2L, CLng(Site.Sql("SELECT COUNT(*) FROM Readings WHERE NodeID = 95 AND (Timestamp < '2040-05-01' OR Timestamp > '2040-06-01')")))
         Assert.Equal(2L, CLng(Site.Sql("SELECT COUNT(*) FROM Readings WHERE NodeID = 95")))

@@ -59,11 +59,10 @@ Public Class CGlobalTests
         Dim text As String = IO.File.ReadAllText("c:\WGRlog\TestLog.txt")
         Assert.Contains("CGlobalTests;first line", text)
 
-        Dim folder As String = IO.Path.Combine(Site.Folder, "c:", "WGRlog")
-        IO.File.WriteAllText(IO.Path.Combine(folder, "RotateLog.txt"), New String("x"c, 4000001))
+        IO.File.WriteAllText(IO.Path.Combine(Site.LogFolder, "RotateLog.txt"), New String("x"c, 4000001))
         G.Log("new line", "RotateLog", "CGlobalTests")
-        Assert.Equal(4000001L, New IO.FileInfo(IO.Directory.GetFiles(folder, "RotateLog_*.txt").Single()).Length)
-        text = IO.File.ReadAllText(IO.Path.Combine(folder, "RotateLog.txt"))
+        Assert.Equal(4000001L, New IO.FileInfo(IO.Directory.GetFiles(Site.LogFolder, "RotateLog_*.txt").Single()).Length)
+        text = IO.File.ReadAllText(IO.Path.Combine(Site.LogFolder, "RotateLog.txt"))
         Assert.Contains("CGlobalTests;new line", text)
         Assert.DoesNotContain("xx", text)
     End Sub

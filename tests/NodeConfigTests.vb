@@ -38,7 +38,7 @@ Public Class NodeConfigTests
         b.Post(New Dictionary(Of String, String) From {{descriptionBox, "Tank east"}}, Nothing, update)
         Assert.Equal(200, CInt(b.Response.StatusCode))
         Assert.Equal("Tank east", Row(b, 20)(2))
-        Dim trace As String = IO.File.ReadAllText(IO.Path.Combine(Site.Folder, "c:", "WGRlog", "NodeConfig_Trace.txt"))
+        Dim trace As String = IO.File.ReadAllText(IO.Path.Combine(Site.LogFolder, "NodeConfig_Trace.txt"))
         Assert.Matches("NodeID value before update: [^\n]*Tank;", trace)
         Assert.Matches("NodeID value after update: [^\n]*Tank east;", trace)
 

@@ -16,6 +16,8 @@ Public Class SiteFixture
     Public ReadOnly BaseUrl As String
     Public ReadOnly SqlPort As Integer
     Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "wgrsite-" & Guid.NewGuid().ToString("N"))
+    ''' <summary>The pages' c:\WGRlog, which run.sh start makes under the folder it starts in.</summary>
+    Public ReadOnly LogFolder As String = Path.Combine(Folder, "c:", "WGRlog")
     Private ReadOnly Root As String
     Private ReadOnly Server As Process
     Private ReadOnly Env As New Dictionary(Of String, String)

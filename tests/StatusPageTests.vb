@@ -120,13 +120,13 @@ Public Class StatusPageTests
         Dim update As String = Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*)&#39;,&#39;&#39;\)"">Update<").Groups(1).Value
         b.Post(New Dictionary(Of String, String) From {{box("5550101"), "5550102"}, {box("Night shift"), "Day shift"}, {box("night@example.org"), "day@example.org"}}, Nothing, update)
         Assert.Equal({"5550102", "Day shift", "day@example.org"}, b.Rows("GridView2")(1).Item2.Skip(1).ToArray())
-        Dim trace As String = IO.File.ReadAllText(IO.Path.Combine(Site.Folder, "c:", "WGRlog", "SiteSettings_Trace.txt"))
+        Dim trace As String = IO.File.ReadAllText(IO.Path.Combine(Site.LogFolder, "SiteSettings_Trace.txt"))
         Assert.Contains("SMS Phone# before update: 5550101,Night shift", trace)
         Assert.Contains("SMS Phone# after update: 5550102,Day shift", trace)
         Dim delete As String = Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*GridView2[^&]*)&#39;,&#39;([^&]*)&#39;\)"">Delete<").Value
         Dim m As Match = Regex.Match(delete, "&#39;([^&]*)&#39;,&#39;([^&]*)&#39;")
         b.Post(Nothing, Nothing, m.Groups(1).Value, m.Groups(2).Value)
         Assert.Equal(0L, CLng(Site.Sql("SELECT COUNT(*) FROM SMSRecipients")))
-        Assert.Contains("SMS Phone# deleted: 5550102,Day shift", IO.File.ReadAllText(IO.Path.Combine(Site.Folder, "c:", "WGRlog", "SiteSettings_Trace.txt")))
+        Assert.Contains("SMS Phone# deleted: 5550102,Day shift", IO.File.ReadAllText(IO.Path.Combine(Site.LogFolder, "SiteSettings_Trace.txt")))
     End Sub
 End Class
