@@ -55,8 +55,18 @@ Public Class CGlobalTests
 
     <Fact>
     Public Sub LogWritesItsFileOnANewMachineAndRotatesItInTheLogFolderPastFourMillionBytes()
-        G.Log("first line", "TestLog", "CGlobalTests")
-        Dim text As String = IO.File.ReadAllText("c:\WGRlog\TestLog.txt")
+        ' A new machine: no log folder yet, and then a log that cannot be opened (a folder in its place).
+        Dim machine As String = IO.Path.Combine(Site.Folder, "newmachine")
+        IO.Directory.CreateDirectory(machine)
+        IO.Directory.SetCurrentDirectory(machine)
+        Try
+            G.Log("first line", "TestLog", "CGlobalTests")
+            IO.Directory.CreateDirectory(IO.Path.Combine("c:", "WGRlog", "TALVITRAWebApp.txt"))
+            G.Log("lost line")
+        Finally
+            IO.Directory.SetCurrentDirectory(Site.Folder)
+        End Try
+        Dim text As String = IO.File.ReadAllText(IO.Path.Combine(machine, "c:", "WGRlog", "TestLog.txt"))
         Assert.Contains("CGlobalTests;first line", text)
 
         IO.File.WriteAllText(IO.Path.Combine(Site.LogFolder, "RotateLog.txt"), New String("x"c, 4000001))

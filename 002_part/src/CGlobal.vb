@@ -6,6 +6,7 @@ Imports System.Text
 
 Public Class CGlobal
     Public Error_Message As String = "Please Verify the input and try again."
+    Private InEventLog As Boolean = False
 
     Sub SetCOMPort()
         Try
@@ -55,9 +56,13 @@ Public Class CGlobal
             If Not EventLog.SourceExists(sSource) Then EventLog.CreateEventSource(sSource, "Application")
             oEventLog.Source = sSource
             oEventLog.WriteEntry(Entry, EventType)
-            ' Log calls back into this method when its file work fails, so the two call each
-            ' other.
-            Log(Entry, "TALVITRAWebApp", "CGlobal")
+            ' Log calls back into this method when its file work fails. The flag lets that nested
+            ' call write the event log but not call Log again, so the two never loop.
+            If Not InEventLog Then
+                InEventLog = True
+                Log(Entry, "TALVITRAWebApp", "CGlobal")
+                InEventLog = False
+            End If
             Return True
         Catch
             Return False
@@ -71,7 +76,7 @@ Public Class CGlobal
         objStreamWriter = Nothing
         Try
             If Not IO.File.Exists(FilePath) Then
-                My.Computer.FileSystem.CreateDirectory("c:\WGRlog")
+                My.Computer.FileSystem.CreateDirectory(Path.GetDirectoryName(FilePath))
                 objStreamWriter = IO.File.CreateText(FilePath)
                 objStreamWriter.WriteLine(LogFileName & " " & "Info-")
             Else
@@ -444,15 +449,15 @@ Public Class CGlobal
         Dim strQueryResult As List(Of Integer) = New List(Of Integer)
 
 
-        ' BETWEEN includes both ends. The date strings are sent as text and converted by the
-        ' server.
+        ' BETWEEN includes both ends. The date strings are read in the web server's culture and
+        ' sent as dates.
         commandString = "SELECT [BatteryStatus]  FROM [TALVITRAData].[dbo].[Nodestatus]  where NodeID in(" & NodeIDListForSQLQuery.ToString & ") and timestamp between @STDatetime and @EndDatetime"
         Try
             Using dbEstablishedConnection As New SqlConnection(connectionString)
                 dbEstablishedConnection.Open()
                 Dim commandObject As SqlCommand = New SqlCommand(commandString, dbEstablishedConnection)
-                commandObject.Parameters.AddWithValue("@STDatetime", STDatetime)
-                commandObject.Parameters.AddWithValue("@EndDatetime", EndDatetime)
+                commandObject.Parameters.AddWithValue("@STDatetime", CDate(STDatetime))
+                commandObject.Parameters.AddWithValue("@EndDatetime", CDate(EndDatetime))
                 Dim response As SqlDataReader
                 response = commandObject.ExecuteReader()
                 If response.HasRows Then
@@ -471,6 +476,7 @@ Public Class CGlobal
         Catch ex As Exception
             Log(ex.Message, "TALVITRAWebApp", "CGlobal.aspx.vb")
             WriteToEventLog(ex.Message, EventLogEntryType.Error)
+            Return 0
         End Try
         Return i
     End Function
