@@ -52,12 +52,14 @@ Public Class NodeConfigTests
     End Sub
 
     <Fact>
-    Public Sub SavingAListWhoseFirstNodeExistsUpdatesItAndInsertsTheRest()
+    Public Sub SavingAListUpdatesEachExistingNodeWithTheTypedNameAndInsertsTheRest()
         Site.Sql("INSERT INTO NodeSettings (NodeID, Description, Units, MinValue, MaxValue, LCL, UCL) VALUES (7270, 'Old', 'C', 0, 10, 1, 9)")
+        Site.Sql("INSERT INTO NodeSettings (NodeID, Description, Units, MinValue, MaxValue, LCL, UCL) VALUES (7271, 'Old', 'C', 0, 10, 1, 9)")
         Dim b As Browser = Details()
         b.Post(New Dictionary(Of String, String) From {{"NodeIDTextBox", "7270-7272"}, {"Units", "Unit_RadioButton"}, {"NameTextBox", "Pen"}, {"Unit_TextBox", "C"},
             {"Min_TextBox", "0"}, {"Max_TextBox", "50"}, {"LCL_TextBox", "5"}, {"UCL_TextBox", "40"}, {"Precision_TextBox", "1"}}, "Update_Button")
         Assert.Equal("Pen", Site.Sql("SELECT Description FROM NodeSettings WHERE NodeID = 7270"))
+        Assert.Equal("Pen", Site.Sql("SELECT Description FROM NodeSettings WHERE NodeID = 7271"))
         Assert.Equal(2L, CLng(Site.Sql("SELECT COUNT(*) FROM NodeSettings WHERE NodeID IN (7271, 7272) AND MaxValue = 50")))
         Site.Sql("DELETE FROM NodeSettings WHERE NodeID BETWEEN 7270 AND 7272")
     End Sub
@@ -90,6 +92,9 @@ Public Class NodeConfigTests
             {"P1_TextBox", "1"}, {"P2_TextBox", "1000"}, {"V1_TextBox", "0"}, {"V2_TextBox", "6"}}, "Update_Button")
         Assert.Equal("WTR-LOG", Site.Sql("SELECT NodeDetail FROM NodeSettings WHERE NodeID = 31"))
         Assert.Equal(0.5 * 10.35, CDbl(Site.Sql("SELECT MaxValue FROM NodeSettings WHERE NodeID = 31")), 3)
+        Site.Sql("UPDATE NodeSettings SET NodeConfigDetail = 'GC=1,P1=1,P2=1000,V1=0,V2=6,PO=1,VO=5,WTRTYPE=10,' WHERE NodeID = 31")
+        b.Open("NodeDetails.aspx?NodeID=31")
+        Assert.Matches("<option selected=""selected"" value=""10"">", b.Html)
 
         b = Details()
         b.Post(New Dictionary(Of String, String) From {{"Units", "Unit1_RadioButton"}}, Nothing, "Unit1_RadioButton")

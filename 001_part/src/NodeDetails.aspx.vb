@@ -31,6 +31,8 @@ Partial Public Class NodeDetails
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim NodeID As Integer = 0
         Dim NodeInfo1 As NodeInfoAll
+        ' Load runs before the control events, so messages those handlers set still appear.
+        ErrorDisplay_Label.Text = ""
 
         If Not Page.IsPostBack Then
             NodeIDTextBox.Text = Request.QueryString("NodeID")
@@ -173,7 +175,7 @@ Partial Public Class NodeDetails
                             Me.EnableOffset(False)
                         End If
 
-                        WTRType_DropDownList.Text = NodeCongfidDetailArray(6).Split("=")(1)
+                        WTRType_DropDownList.Text = NodeCongfidDetailArray(7).Split("=")(1)
 
                     Else
                         Me.Offset_CheckBox.Checked = False
@@ -199,9 +201,6 @@ Partial Public Class NodeDetails
             End If
 
         End If
-
-        ' Load runs before the control events, so messages those handlers set still appear.
-        ErrorDisplay_Label.Text = ""
 
     End Sub
 
@@ -278,7 +277,7 @@ Partial Public Class NodeDetails
                     DeviceType = "WTR_5V"
                 ElseIf WTRType_DropDownList.Text = "10" Then
                     WTRRefV1 = 0.0
-                    WTRRefV2 = 10.32
+                    WTRRefV2 = 10.35
                     DeviceType = "WTR_10V"
                 ElseIf WTRType_DropDownList.Text = "20" Then
                     WTRRefV1 = 0.0
@@ -608,7 +607,7 @@ Partial Public Class NodeDetails
                     'Call update
                     If ExistingNodeIDList.Contains(NodeIDList(NodeIDCheck)) Then
                         Dim Request As New SqlClient.SqlCommand(sql, con)
-                        Request.Parameters.AddWithValue("@Description", Description)
+                        Request.Parameters.AddWithValue("@Description", NameTextBox.Text)
                         Request.Parameters.AddWithValue("@Units", Units)
                         Request.Parameters.AddWithValue("@LCL", LCL)
                         Request.Parameters.AddWithValue("@UCL", UCL)
@@ -619,8 +618,8 @@ Partial Public Class NodeDetails
 
                         Dim Result As Object = Request.ExecuteScalar()
 
-                        ' Description is cleared after the first write. Later inserts fall back to
-                        ' "NodeID n", and later updates write an empty description.
+                        ' Every updated node takes the typed description. Description is cleared
+                        ' after the first write, so later inserts fall back to "NodeID n".
                         Description = ""
                         globalObject.Log("NodeID " & NodeIDTextBox.Text & " updated.", "NodeConfig_Trace", "")
                     Else
@@ -738,7 +737,7 @@ Partial Public Class NodeDetails
             NASAPoly.Add(1.8558770032 * (10 ^ -5))
             NASAPoly.Add(-9.9457592874 * (10 ^ -8))
             NASAPoly.Add(3.1840945719 * (10 ^ -10))
-            NASAPoly.Add(-5.6075059059 * (10 ^ -13))
+            NASAPoly.Add(-5.6072844889 * (10 ^ -13))
             NASAPoly.Add(5.6075059059 * (10 ^ -16))
             NASAPoly.Add(-3.2020720003 * (10 ^ -19))
             NASAPoly.Add(9.7151147152 * (10 ^ -23))
