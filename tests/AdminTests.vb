@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Text.RegularExpressions
 
 ''' <summary>admin.aspx, signed in as master: services, text logs, web logs and the purge.</summary>
 <Collection("Site")>
@@ -30,6 +31,7 @@ Public Class AdminTests
         Assert.DoesNotContain(">DataCollectorService:Running<", b.Html)
         b.Post(New Dictionary(Of String, String) From {{Browser.Content & "ListBox1", "C:\WGRLog\AdminTest.txt"}}, Browser.Content & "Button7")
         Assert.Matches("first line\r?\n.*second line", b.Html)
+        Assert.Single(Regex.Matches(b.Html, ">DataCollectorService:"))
     End Sub
 
     <Fact>
@@ -41,10 +43,13 @@ Public Class AdminTests
         Assert.Contains(">web1.txt<", b.Html)
         b.Post(item, Browser.Content & "OpenButton")
         Assert.Contains("window.open('log/web1.txt'", b.Html)
+        Assert.Single(Regex.Matches(b.Html, ">WGRSMSService:"))
         Assert.Equal("web log text", New Browser(Site).Open("log/web1.txt"))
         b.Post(item, Browser.Content & "DeleteButton")
         Assert.False(IO.File.Exists(file))
         Assert.DoesNotContain(">web1.txt<", b.Html)
+        b.Post(New Dictionary(Of String, String) From {{Browser.Content & "LogFilesListBox", Nothing}}, Browser.Content & "DeleteButton")
+        Assert.Equal(200, CInt(b.Response.StatusCode))
     End Sub
 
     <Fact>
@@ -56,7 +61,7 @@ Public Class AdminTests
         Dim b As Browser = SignedIn()
         b.Post(New Dictionary(Of String, String) From {{Browser.Content & "StartDT_TextBox", "12/45/2040"}, {Browser.Content & "EndDT_TextBox", "12/31/2040"}}, Browser.Content & "Delete_Button")
         Assert.Equal(4L, CLng(Site.Sql("SELECT COUNT(*) FROM Readings WHERE NodeID = 95")))
-        Assert.Contains("Conversion failed when converting date and/or time from character string.", IO.File.ReadAllText(Path.Combine(Site.LogFolder, "TALVITRAWebApp.txt")))
+        Assert.Contains("Conversion from string ""12/45/2040"" to type 'Date' is not valid.", IO.File.ReadAllText(Path.Combine(Site.LogFolder, "TALVITRAWebApp.txt")))
         b.Post(New Dictionary(Of String, String) From {{Browser.Content & "StartDT_TextBox", "5/1/2040"}, {Browser.Content & "EndDT_TextBox", "5/31/2040 11:59:59 PM"}}, Browser.Content & "Delete_Button")
         Assert.Equal(2L, CLng(Site.Sql("SELECT COUNT(*) FROM Readings WHERE NodeID = 95 AND (Timestamp < '2040-05-01' OR Timestamp > '2040-06-01')")))
         Assert.Equal(2L, CLng(Site.Sql("SELECT COUNT(*) FROM Readings WHERE NodeID = 95")))

@@ -41,10 +41,10 @@ Public Class ChartTests
     End Function
 
     Private Sub SavesImage(ByVal page As String, ByVal file As String, ByVal nodes As String)
-        Dim folder As String = IO.Path.Combine(Site.Folder, "images")
+        Dim folder As String = IO.Path.Combine(Site.Folder, "site", "images")
         IO.Directory.CreateDirectory(folder)
         Dim b As New Browser(Site)
-        b.Open(page & "?CR=1&FP=" & Uri.EscapeDataString(folder) & "&SID=7&NID=" & nodes & "&SD=" & Uri.EscapeDataString(Start) & "&ED=" & Uri.EscapeDataString(Finish))
+        b.Open(page & "?CR=1&FP=images&SID=7&NID=" & nodes & "&SD=" & Uri.EscapeDataString(Start) & "&ED=" & Uri.EscapeDataString(Finish))
         Dim png As Byte() = IO.File.ReadAllBytes(IO.Path.Combine(folder, file))
         Assert.Equal(&H89, CInt(png(0)))
     End Sub
@@ -72,6 +72,8 @@ Public Class ChartTests
             b.Post(New Dictionary(Of String, String) From {{Browser.Content & "AutoScale_CheckBox", Nothing}}, Nothing, Browser.Content & "AutoScale_CheckBox")
             Assert.Equal(200, CInt(b.Response.StatusCode))
             Assert.DoesNotMatch("<input[^>]*Min_TextBox[^>]*disabled", b.Html)
+            b.Post(New Dictionary(Of String, String) From {{Browser.Content & "Min_TextBox", ""}}, Browser.Content & "Add_Button")
+            Assert.Equal(200, CInt(b.Response.StatusCode))
             If page <> "Graph_Bat.aspx" Then Continue For
             b.Post(New Dictionary(Of String, String) From {{Browser.Content & "Min_TextBox", "3.2"}, {Browser.Content & "Max_TextBox", "4"}}, Browser.Content & "Update_Button")
             Assert.Equal({"3.6", "3.4"}, Points(b).Select(Function(p) p.Item1.Split(ControlChars.Lf).Last()).ToArray())
@@ -101,8 +103,16 @@ Public Class ChartTests
         b.Post(Nothing, Nothing, ChartName, Points(b)(0).Item2)
         Assert.StartsWith("Selected Data Point=All Nodes;12/1/2026", Title(b))
         Assert.EndsWith("; 82", Title(b))
+        Site.Sql("INSERT INTO NodeSettings (NodeID, Description, Units, MinValue, MaxValue, LCL, UCL) VALUES (79, NULL, 'C', 0, 40, 0, 40)")
+        Site.Sql("INSERT INTO WTRReadings (NodeID, TimeStamp, Reading3, Reading4, Reading5) VALUES (79, '2026-12-01 03:00:00', 1, 1, 1)")
         b = Draw("Graph_Diagnostic.aspx", Nothing)
-        Assert.Equal({"NodeID 82", "NodeID 82"}, Points(b).Select(Function(p) p.Item1.Split(ControlChars.Lf)(0).TrimEnd(";"c)).ToArray())
+        Site.Sql("DELETE FROM WTRReadings WHERE NodeID = 79")
+        Site.Sql("DELETE FROM NodeSettings WHERE NodeID = 79")
+        Assert.Equal({"NodeID 79", "NodeID 82", "NodeID 82"}, Points(b).Select(Function(p) p.Item1.Split(ControlChars.Lf)(0).TrimEnd(";"c)).OrderBy(Function(x) x).ToArray())
+        b = New Browser(Site)
+        b.Open("Graph_Diagnostic.aspx")
+        b.Post(Nothing, Browser.Content & "Remove_Button")
+        Assert.Equal(200, CInt(b.Response.StatusCode))
     End Sub
 
     <Fact>

@@ -96,6 +96,27 @@ Public Class HistoryPageTests
     End Sub
 
     <Fact>
+    Public Sub ASortedGridStaysSortedOnItsNextPageAndInItsExport()
+        Dim batch As New Text.StringBuilder
+        For i As Integer = 0 To 24
+            Dim stamp As String = "'2026-01-01 00:" & i.ToString("00") & ":00'"
+            batch.AppendLine("INSERT INTO WTRReadings (NodeID, TimeStamp, Reading3, Reading4, Reading5) VALUES (53, " & stamp & ", " & (200 - i) & ", 15, 15)")
+            batch.AppendLine("INSERT INTO Diagnostic (NodeID, Timestamp, Message) VALUES (53, " & stamp & ", 'm" & (200 - i) & "')")
+        Next
+        Site.Sql(batch.ToString())
+        For Each page As String() In {New String() {"Table.aspx", "Reading3", ""}, New String() {"AlarmHistory_ST.aspx", "Reading3", ""}, New String() {"Diagnostic_History.aspx", "Message", "m"}}
+            Dim b As Browser = Query(page(0), "53")
+            b.Post(Nothing, Nothing, Browser.Content & "GridView1", "Sort$" & page(1))
+            b.Post(Nothing, Nothing, Browser.Content & "GridView1", "Page$2")
+            Assert.Equal({"180", "179", "178", "177", "176"}.Select(Function(v) page(2) & v).ToArray(), b.Rows().Skip(1).Take(5).Select(Function(r) r.Item2(2)).ToArray())
+            b.Post(Nothing, Browser.Content & "Export_Button")
+            Assert.Equal(page(2) & "200", Column(b, 2).First())
+        Next
+        Site.Sql("DELETE FROM WTRReadings WHERE NodeID = 53")
+        Site.Sql("DELETE FROM Diagnostic WHERE NodeID = 53")
+    End Sub
+
+    <Fact>
     Public Sub NodeDataListsReadingsBetweenTwoNodeIDs()
         Dim b As New Browser(Site)
         b.Open("NodeData.aspx")

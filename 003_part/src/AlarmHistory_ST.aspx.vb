@@ -122,8 +122,8 @@ Partial Class AlarmHistory_ST
             Using conn = New SqlConnection(csName)
                 conn.Open()
                 Dim cmd As SqlCommand = New SqlCommand(SqlText, conn)
-                cmd.Parameters.AddWithValue("@StartDT", StartDT_TextBox.Text)
-                cmd.Parameters.AddWithValue("@EndDT", EndDT_TextBox.Text)
+                cmd.Parameters.AddWithValue("@StartDT", CDate(StartDT_TextBox.Text))
+                cmd.Parameters.AddWithValue("@EndDT", CDate(EndDT_TextBox.Text))
                 Dim reader As SqlDataReader = cmd.ExecuteReader()
                 Dim dt As New DataTable()
                 dt.Load(reader)
@@ -150,6 +150,8 @@ Partial Class AlarmHistory_ST
         ' not just the current page.
         GridView1.AllowPaging = False
         Update(Session("SortField"), Session("SortType"))
+        GridView1.DataSource = SortDataTable(DirectCast(GridView1.DataSource, DataTable), True)
+        GridView1.DataBind()
 
         Response.Clear()
         Response.AddHeader("content-disposition", "attachment;filename=FileName.xls")
@@ -186,15 +188,18 @@ Partial Class AlarmHistory_ST
     Protected Sub GridView1_PageIndexChanging(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewPageEventArgs) Handles GridView1.PageIndexChanging
         GridView1.PageIndex = e.NewPageIndex
         Update(Session("SortField"), Session("SortType"))
+        ' The column sort chosen earlier is applied again to the new page.
+        GridView1.DataSource = SortDataTable(DirectCast(GridView1.DataSource, DataTable), True)
+        GridView1.DataBind()
     End Sub
 
     Protected Sub AllNodes_CheckBox_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles AllNodes_CheckBox.CheckedChanged
         Dim i As Integer
         Dim NodeList As String = ""
-        If AllNodes_CheckBox.Checked = True Then
+        If AllNodes_CheckBox.Checked = True AndAlso StartNodeID_DropDownList.Items.Count > 0 Then
             SelectedNodeID_TextBox.Text = ""
             ' Item text has the form "NodeID-description", and the ID is the part before the first
-            ' "-". Items(0) needs the list to hold at least one node.
+            ' "-".
             NodeList = StartNodeID_DropDownList.Items(0).Text.Split("-")(0)
             For i = 1 To StartNodeID_DropDownList.Items.Count - 1
                 NodeList = NodeList & "," & StartNodeID_DropDownList.Items(i).Text.Split("-")(0)

@@ -46,12 +46,13 @@ Public Class AlarmReset_ST
         Catch ex As Exception
             'Do error logic
             Dim globalObject As New CGlobal
-            ' Failures are only logged, and the user sees no message.
+            ' A failure is logged and shown to the user, and the grid is left as it was.
             globalObject.WriteToEventLog(ex.Message, EventLogEntryType.Error)
+            Response.Write("<script>alert('" & globalObject.Error_Message & "');</script>")
+            Return
 
         End Try
 
-        ' This rebind runs even when the update threw, because the catch only logs the error.
         GridView1.DataBind()
 
     End Sub

@@ -33,13 +33,12 @@ Partial Class AllNodes_Graph
         ' redraw the current data and zoom.
         Chart1.CallbackStateContent = Dundas.Charting.WebControl.CallbackStateContent.SeriesPoints Or Dundas.Charting.WebControl.CallbackStateContent.AxisScaleView
 
-        If AutoScale_CheckBox.Checked Then
-            ' NaN lets the chart compute the value axis range from the plotted data.
+        If AutoScale_CheckBox.Checked OrElse Not IsNumeric(Min_TextBox.Text) OrElse Not IsNumeric(Max_TextBox.Text) Then
+            ' NaN lets the chart compute the value axis range from the plotted data, also when a
+            ' box holds no number.
             Chart1.ChartAreas("Default").AxisY.Minimum = Double.NaN
             Chart1.ChartAreas("Default").AxisY.Maximum = Double.NaN
         Else
-            ' With autoscale off, both boxes must hold text that CDbl can parse, or the page load
-            ' fails here.
             Chart1.ChartAreas("Default").AxisY.Minimum = CDbl(Min_TextBox.Text)
             Chart1.ChartAreas("Default").AxisY.Maximum = CDbl(Max_TextBox.Text)
         End If
@@ -88,10 +87,9 @@ Partial Class AllNodes_Graph
             SeriesName = "All Nodes"
             ' Create the data reader and populate it with the proper data
             selectCMD = New SqlCommand(strSQL, myConnection)
-            ' The dates go to SQL Server as text, so the textbox format must be one the server can
-            ' convert to a datetime.
-            selectCMD.Parameters.AddWithValue("@StartDT", StartDT_TextBox.Text)
-            selectCMD.Parameters.AddWithValue("@EndDT", EndDT_TextBox.Text)
+            ' The text boxes are read as dates in the web server's culture, as they were written.
+            selectCMD.Parameters.AddWithValue("@StartDT", CDate(StartDT_TextBox.Text))
+            selectCMD.Parameters.AddWithValue("@EndDT", CDate(EndDT_TextBox.Text))
             myReader = selectCMD.ExecuteReader
             ' see if there is any data
             If Not myReader.HasRows Then

@@ -251,15 +251,14 @@ Public Class Default_ST
     'Goes through the database for all data in the last 48 hours, looks for readings that are not zero
     'and stores them inside the server dictionary
     Private Function GetDuplicateData() As Boolean
-        ' The window covers the 48 hours before now. Both ends are passed as text formatted in the
-        ' current culture.
-        Dim datestart As String = Now.AddDays(-2.0)
-        Dim dateEnd As String = Now
+        ' The window covers the 48 hours before now. Both ends are passed as dates.
+        Dim datestart As Date = Now.AddDays(-2.0)
+        Dim dateEnd As Date = Now
+        Dim connection As SqlClient.SqlConnection = Nothing
         Try
             Dim i As Integer
             Dim n As Integer
             Dim command As SqlClient.SqlCommand
-            Dim connection As SqlClient.SqlConnection
 
             Dim reader As SqlClient.SqlDataReader
             Dim NodeList As List(Of Integer) = globalObject.GetNodeIDListFromDB()
@@ -303,6 +302,9 @@ Public Class Default_ST
             End While
             connection.Close()
         Catch ex As Exception
+            If connection IsNot Nothing Then
+                connection.Close()
+            End If
             globalObject.Log("GetDuplicateData() Error;" & ex.Message, "WGRWebApp", "Default.aspx.vb")
 
         End Try

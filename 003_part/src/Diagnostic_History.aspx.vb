@@ -80,10 +80,10 @@ Partial Public Class Diagnostic_History
             con = New SqlConnection(connectionString)
             con.Open()
             cmd = New SqlCommand(sql, con)
-            ' The dates go to the server as text, so the server has to parse them. Text it cannot
-            ' convert ends up in the Catch block, which shows the generic message.
-            cmd.Parameters.AddWithValue("@StartDT", StartDT_TextBox.Text)
-            cmd.Parameters.AddWithValue("@EndDT", EndDT_TextBox.Text)
+            ' The dates are read in the web server's culture and sent as dates. Text that is no date
+            ' ends up in the Catch block, which shows the generic message.
+            cmd.Parameters.AddWithValue("@StartDT", CDate(StartDT_TextBox.Text))
+            cmd.Parameters.AddWithValue("@EndDT", CDate(EndDT_TextBox.Text))
             If Not nodeIds Is Nothing Then
                 For i As Integer = 0 To nodeIds.Count - 1
                     cmd.Parameters.AddWithValue("@NodeID" & i.ToString(), nodeIds(i))
@@ -132,6 +132,8 @@ Partial Public Class Diagnostic_History
         GridView1.AllowPaging = False ' This is important to export all the data to excel. Not just the current page
 
         Update(CType(Session("SortField"), String), CType(Session("SortType"), String))
+        GridView1.DataSource = SortDataTable(DirectCast(GridView1.DataSource, DataTable), True)
+        GridView1.DataBind()
 
         Response.Clear()
         Response.AddHeader("content-disposition", _
@@ -198,13 +200,14 @@ Partial Public Class Diagnostic_History
         GridView1.PageIndex = e.NewPageIndex
 
         Update(CType(Session("SortField"), String), CType(Session("SortType"), String))
+        GridView1.DataSource = SortDataTable(DirectCast(GridView1.DataSource, DataTable), True)
+        GridView1.DataBind()
 
     End Sub
     Protected Sub AllNodes_CheckBox_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles AllNodes_CheckBox.CheckedChanged
-        If Me.AllNodes_CheckBox.Checked Then
+        If Me.AllNodes_CheckBox.Checked AndAlso Me.StartNodeID_DropDownList.Items.Count > 0 Then
             Me.SelectedNodeID_TextBox.Text = ""
             Dim listTemp As String = ""
-            ' Items(0) requires the dropdown to hold at least one node.
             listTemp = Me.StartNodeID_DropDownList.Items(0).Text.Split("-"c)(0)
             For i As Integer = 1 To Me.StartNodeID_DropDownList.Items.Count - 1
                 listTemp = listTemp + "," + Me.StartNodeID_DropDownList.Items(i).Text.Split("-"c)(0)

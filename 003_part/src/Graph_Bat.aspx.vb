@@ -40,7 +40,7 @@ Partial Public Class Graph_Bat
         Chart1.CallbackStateContent = CallbackStateContent.All
 
         'Configure chart's maximum and minimum
-        If AutoScale_CheckBox.Checked = True Then
+        If AutoScale_CheckBox.Checked = True OrElse Not IsNumeric(Min_TextBox.Text) OrElse Not IsNumeric(Max_TextBox.Text) Then
             Chart1.ChartAreas("Default").AxisY.Minimum = Double.NaN
             Chart1.ChartAreas("Default").AxisY.Maximum = Double.NaN
         Else
@@ -103,7 +103,11 @@ Partial Public Class Graph_Bat
             Exit Sub
         End If
 
-        ImageFullPath = FilePath & "\" & ImageFileName
+        ' The image is kept inside the site's folder: FP names a folder under it.
+        ImageFullPath = Path.GetFullPath(Path.Combine(Request.PhysicalApplicationPath, (FilePath & "\" & ImageFileName).Replace("\"c, Path.DirectorySeparatorChar)))
+        If Not ImageFullPath.StartsWith(Request.PhysicalApplicationPath, StringComparison.Ordinal) Then
+            Exit Sub
+        End If
 
         Chart1.Save(ImageFullPath)
 
@@ -158,8 +162,8 @@ Partial Public Class Graph_Bat
                 Else
                     Dim Description As String = ""
                     Dim dbCommand As SqlCommand = New SqlCommand(sqlquery, dbConnection)
-                    dbCommand.Parameters.AddWithValue("@StartDT", StartDT_TextBox.Text)
-                    dbCommand.Parameters.AddWithValue("@EndDT", EndDT_TextBox.Text)
+                    dbCommand.Parameters.AddWithValue("@StartDT", CDate(StartDT_TextBox.Text))
+                    dbCommand.Parameters.AddWithValue("@EndDT", CDate(EndDT_TextBox.Text))
                     Dim reader As SqlDataReader = dbCommand.ExecuteReader()
                     If reader.HasRows Then
 
@@ -222,7 +226,7 @@ Partial Public Class Graph_Bat
                                 Chart1.Series(dataseriestitle).ToolTip = "#SER;\n#VALX{g},\n#VALY{F1}"
                             End If
 
-                        ElseIf rowcount > 1500 Then
+                        Else
 
                             Chart1.Series(dataseriestitle).Type = SeriesChartType.Line
                             Chart1.Series(dataseriestitle).ShadowOffset = 0
@@ -269,9 +273,9 @@ Partial Public Class Graph_Bat
         Dim sqlquery As String = ""
         Dim NodeIDListOrder As New List(Of Integer)
 
-        sqlquery = "IF EXISTS(SELECT TABLE_NAME FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'tmptable43') DROP TABLE tmptable43 SELECT     NodeID, MAX([timestamp]) AS [timestamp] into [tmptable43] FROM wgrdata.dbo.Node_Status_and_Health where timestamp between @StartDT and @EndDT " & " GROUP BY NodeID select Node_Status_and_Health.nodeid, tmptable43.timestamp, Node_Status_and_Health.Expr1 from tmptable43 " & _
-                   "INNER join wgrdata.dbo.Node_Status_and_Health ON wgrdata.dbo.Node_Status_and_Health.nodeID = tmptable43.nodeid " & _
-                   "And wgrdata.dbo.Node_Status_and_Health.timestamp=tmptable43.timestamp " & _
+        sqlquery = "IF EXISTS(SELECT TABLE_NAME FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = '#tmptable43') DROP TABLE #tmptable43 SELECT     NodeID, MAX([timestamp]) AS [timestamp] into #tmptable43 FROM wgrdata.dbo.Node_Status_and_Health where timestamp between @StartDT and @EndDT " & " GROUP BY NodeID select Node_Status_and_Health.nodeid, #tmptable43.timestamp, Node_Status_and_Health.Expr1 from #tmptable43 " & _
+                   "INNER join wgrdata.dbo.Node_Status_and_Health ON wgrdata.dbo.Node_Status_and_Health.nodeID = #tmptable43.nodeid " & _
+                   "And wgrdata.dbo.Node_Status_and_Health.timestamp=#tmptable43.timestamp " & _
                    "where Node_Status_and_Health.NodeID in (" & delimitedlist.ToString() & ") " & _
                    " order by Node_Status_and_Health.Expr1 DESC"
 
@@ -279,8 +283,8 @@ Partial Public Class Graph_Bat
             Using dbConnection As New SqlConnection(TALVITRADataConnectionString)
                 dbConnection.Open()
                 Dim dbCommand As New SqlCommand(sqlquery, dbConnection)
-                dbCommand.Parameters.AddWithValue("@StartDT", stDatetime)
-                dbCommand.Parameters.AddWithValue("@EndDT", edDatetime)
+                dbCommand.Parameters.AddWithValue("@StartDT", CDate(stDatetime))
+                dbCommand.Parameters.AddWithValue("@EndDT", CDate(edDatetime))
                 Dim sqlreader As SqlDataReader = dbCommand.ExecuteReader()
                 If sqlreader.HasRows = False Then
                     Return NodeIDListCol
@@ -352,7 +356,7 @@ Partial Public Class Graph_Bat
 
         For i = 0 To saryNodeID.Length - 1 Step 1
             If saryNodeID(i) = "" Then
-                Exit Sub
+                Continue For
             End If
             NodeID = CInt(saryNodeID(i))
             seriesname = "NodeID " & NodeID
@@ -386,7 +390,7 @@ Partial Public Class Graph_Bat
     End Sub
 
     Protected Sub AllNodes_CheckBox_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles AllNodes_CheckBox.CheckedChanged
-        If AllNodes_CheckBox.Checked Then
+        If AllNodes_CheckBox.Checked AndAlso StartNodeID_DropDownList.Items.Count > 0 Then
             SelectedNodeID_TextBox.Text = ""
             Dim i As Integer
             Dim sAllNodes As String = ""

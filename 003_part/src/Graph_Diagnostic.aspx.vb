@@ -22,13 +22,11 @@ Partial Class Graph_Diagnostic_ST
         End If
 
         Chart1.CallbackStateContent = Dundas.Charting.WebControl.CallbackStateContent.PlotAreaContent Or Dundas.Charting.WebControl.CallbackStateContent.AxisContent
-        If AutoScale_CheckBox.Checked = True Then
-            ' NaN lets the chart derive the Y range from the data.
+        If AutoScale_CheckBox.Checked = True OrElse Not IsNumeric(Min_TextBox.Text) OrElse Not IsNumeric(Max_TextBox.Text) Then
+            ' NaN lets the chart derive the Y range from the data, also when a box holds no number.
             Chart1.ChartAreas("Default").AxisY.Minimum = System.Double.NaN
             Chart1.ChartAreas("Default").AxisY.Maximum = System.Double.NaN
         Else
-            ' Empty or non-numeric text makes this cast throw, and Page_Load has no handler for
-            ' it.
             Chart1.ChartAreas("Default").AxisY.Minimum = CType(Min_TextBox.Text, Integer)
             Chart1.ChartAreas("Default").AxisY.Maximum = CType(Max_TextBox.Text, Integer)
 
@@ -72,8 +70,8 @@ Partial Class Graph_Diagnostic_ST
             For i = 0 To NodeIDList.Count - 1
                 k = NodeIDList(i)
 
-                ' BETWEEN includes both ends of the window. The bounds are sent as text, so the
-                ' server parses the dates.
+                ' BETWEEN includes both ends of the window. The bounds are read as dates here and
+                ' sent as dates.
                 sSQL = "SELECT WTRReadings.timestamp,WTRReadings.Reading5,WTRReadings.NodeID,Nodesettings.description " & _
                     "FROM [WGRData].[dbo].[WTRReadings] LEFT JOIN Nodesettings on Nodesettings.NodeID=WTRReadings.NodeID where WTRReadings.NodeID=" & _
                     k & " and WTRReadings.timestamp between @StartDT and @EndDT"
@@ -86,8 +84,8 @@ Partial Class Graph_Diagnostic_ST
                 Else
 
                     Dim objCommand1 As New SqlCommand(sSQL, objConn1)
-                    objCommand1.Parameters.AddWithValue("@StartDT", StartDT_TextBox.Text)
-                    objCommand1.Parameters.AddWithValue("@EndDT", EndDT_TextBox.Text)
+                    objCommand1.Parameters.AddWithValue("@StartDT", CDate(StartDT_TextBox.Text))
+                    objCommand1.Parameters.AddWithValue("@EndDT", CDate(EndDT_TextBox.Text))
                     Dim objDataReader1 As SqlDataReader = objCommand1.ExecuteReader()
 
                     ' A node with no readings in the window gets no series and no legend entry.
@@ -102,10 +100,9 @@ Partial Class Graph_Diagnostic_ST
                         Dim tempreading As Integer = 0
 
                         While objDataReader1.Read()
-                            ' The description comes from the last row read. A node without a
-                            ' Nodesettings row gives DBNull here, the cast throws, and the Catch
-                            ' ends the loop for every later node.
-                            NodeDescription = CType(objDataReader1(3), String)
+                            ' The description comes from the last row read. A missing description
+                            ' (DBNull) gives an empty one.
+                            NodeDescription = objDataReader1(3).ToString()
                             tempdate = CType(objDataReader1(0), Date)
                             ' Column 2 is the NodeID, not Reading5, so each node's points sit on
                             ' one horizontal row at its ID and show only when readings were
@@ -166,8 +163,8 @@ Partial Class Graph_Diagnostic_ST
         Return -1
     End Function
     Protected Sub Remove_Button_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Remove_Button.Click
-        ' Removes the oldest series and throws when the chart has none.
-        Chart1.Series.RemoveAt(0)
+        ' Removes the oldest series; with none there is nothing to remove.
+        If Chart1.Series.Count > 0 Then Chart1.Series.RemoveAt(0)
     End Sub
     Private Sub ClearAllGraph()
         Dim cmdLoop As Integer = 0

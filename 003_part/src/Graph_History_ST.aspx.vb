@@ -44,7 +44,7 @@ Partial Class Graph_History_ST
         Chart1.CallbackStateContent = CType(3, Dundas.Charting.WebControl.CallbackStateContent)
 
 
-        If (AutoScale_CheckBox.Checked) Then
+        If (AutoScale_CheckBox.Checked OrElse Not IsNumeric(Min_TextBox.Text) OrElse Not IsNumeric(Max_TextBox.Text)) Then
             Chart1.ChartAreas("Default").AxisY.Minimum = Double.NaN
 
 
@@ -109,7 +109,11 @@ Partial Class Graph_History_ST
         EndDT_TextBox.Text = EndDate
         SelectedNodeID_TextBox.Text = NodeID
         AddNode()
-        ImageName = FilePath & "\" & FileName
+        ' The image is kept inside the site's folder: FP names a folder under it.
+        ImageName = Path.GetFullPath(Path.Combine(Request.PhysicalApplicationPath, (FilePath & "\" & FileName).Replace("\"c, Path.DirectorySeparatorChar)))
+        If Not ImageName.StartsWith(Request.PhysicalApplicationPath, StringComparison.Ordinal) Then
+            Exit Sub
+        End If
 
         Chart1.Save(ImageName)
     End Sub
@@ -182,8 +186,8 @@ Partial Class Graph_History_ST
 
                 strSQL = "Select NodeID, [TimeStamp]," & stYFieldName & " as Temp, Description,Units from dbo.WTR2Readings_EngValue  where NodeID=" & nNodeID & " and  [Timestamp] between @StartDT and @EndDT ORDER by NodeID ASC,[timestamp] DESC"
                 Dim ReadingCMD As New SqlClient.SqlCommand(strSQL, sqlCon)
-                ReadingCMD.Parameters.AddWithValue("@StartDT", StartDT_TextBox.Text)
-                ReadingCMD.Parameters.AddWithValue("@EndDT", EndDT_TextBox.Text)
+                ReadingCMD.Parameters.AddWithValue("@StartDT", CDate(StartDT_TextBox.Text))
+                ReadingCMD.Parameters.AddWithValue("@EndDT", CDate(EndDT_TextBox.Text))
                 Dim reader As SqlClient.SqlDataReader = ReadingCMD.ExecuteReader()
                 If (reader.HasRows <> True) Then
                     reader.Close()
@@ -252,7 +256,7 @@ Partial Class Graph_History_ST
                         Chart1.Series(NodeName).ToolTip = "#SER;\n#VALX{g},\n#VALY{F2}"
 
                     End If
-                ElseIf (TotalRowCount > PermitRowCount) Then
+                Else
                     Chart1.Series(NodeName).Type = CType(2, Dundas.Charting.WebControl.SeriesChartType)
                     Chart1.Series(NodeName).ShadowOffset = 0
                     Chart1.ChartAreas("Default").AxisX.IntervalType = Dundas.Charting.WebControl.DateTimeIntervalType.Days
@@ -356,8 +360,8 @@ Partial Class Graph_History_ST
             Using sqlCon As New SqlClient.SqlConnection(strConnstring)
                 sqlCon.Open()
                 Dim ReadingCMD As New SqlClient.SqlCommand(strSQL, sqlCon)
-                ReadingCMD.Parameters.AddWithValue("@STDatetime", STDatetime)
-                ReadingCMD.Parameters.AddWithValue("@EndDatetime", EndDatetime)
+                ReadingCMD.Parameters.AddWithValue("@STDatetime", CDate(STDatetime))
+                ReadingCMD.Parameters.AddWithValue("@EndDatetime", CDate(EndDatetime))
                 Dim reader As SqlClient.SqlDataReader = ReadingCMD.ExecuteReader()
                 If (reader.HasRows <> True) Then
                     Return 0
@@ -393,7 +397,8 @@ Partial Class Graph_History_ST
         Dim stDataItem As String = ""
         Dim stDescription As String = ""
         Dim nNodeID As Integer
-        strSQL = "SELECT distinct [DeviceID],[description],[NodeID] FROM [WGRData].[dbo].[Nodesettings]"
+        ' Ordered so that each device's own row (NodeID = DeviceID) comes before its channel rows.
+        strSQL = "SELECT distinct [DeviceID],[description],[NodeID] FROM [WGRData].[dbo].[Nodesettings] ORDER BY [DeviceID],[NodeID]"
         Try
             Using sqlCon As New SqlClient.SqlConnection(strConnstring)
                 sqlCon.Open()
@@ -536,7 +541,7 @@ Partial Class Graph_History_ST
 
     Protected Sub AllNodes_CheckBox_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles AllNodes_CheckBox.CheckedChanged
         globalObject.Log("Enter AllNodes_CheckBox_CheckedChanged()", "WGRWebApp", "Graph.aspx.vb")
-        If (AllNodes_CheckBox.Checked = True) Then
+        If (AllNodes_CheckBox.Checked = True AndAlso StartNodeID_DropDownList.Items.Count > 0) Then
             SelectedNodeID_TextBox.Text = ""
             Dim i As Integer = 0
             Dim strNodeList As String = ""

@@ -57,8 +57,7 @@ Partial Class NodeConfig
             Dim reader As SqlDataReader = cmd.ExecuteReader()
             'Read the result set returned by the command object.
             While reader.Read()
-                NodeID = reader.Item(0)
-                If (NodeID.ToString() = NodeIDTextBox.Text) Then
+                If (reader.Item(0).ToString() = NodeID.ToString()) Then
                     result = True
                 End If
             End While
@@ -177,7 +176,8 @@ Partial Class NodeConfig
 
     Protected Sub GridView1_RowCreated(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewRowEventArgs) Handles GridView1.RowCreated
 
-        If (e.Row.RowType = DataControlRowType.DataRow) Then
+        ' Rows rebuilt from view state on a postback carry no data item to read.
+        If (e.Row.RowType = DataControlRowType.DataRow AndAlso e.Row.DataItem IsNot Nothing) Then
             Dim NodeConfigDetailtempstr As String = GetNodeConfigDetails(DataBinder.Eval(e.Row.DataItem, "NodeID"))
             ' These are substring tests taken in order, and the first hit wins. "WTRTYPE=50" would
             ' match the first branch and show 0 to 5. An empty detail string, for a node not in
@@ -328,7 +328,7 @@ Partial Class NodeConfig
         Dim jscript As String
         Dim features As String
         features = "width=" + CStr(width) + "px,height=" + CStr(height) + "px,left='+((screen.width -" + CStr(width) + ") / 2)+',top='+ (screen.height - " + CStr(height) + ") / 2+'"
-        jscript = "window.open('" + PagePath + "');return false;"
+        jscript = "window.open('" + PagePath + "','" + windowName + "','" + features + "');return false;"
 
         opener.Attributes.Add("onClick", jscript)
     End Sub
@@ -338,7 +338,7 @@ Partial Class NodeConfig
         Dim nodeID As String = GridView1.SelectedRow.Cells(4).Text
     End Sub
     Private Sub ShowConfigPopup(ByVal opener As WebControl)
-        OpenPopUp(opener, "NodeDetails.aspx?UPDATE=False&NodeID=<%# Eval('NodeIDTextBox.Text') %>", "Node Details", 676, 420)
+        OpenPopUp(opener, "NodeDetails.aspx?UPDATE=False&NodeID=" + NodeIDTextBox.Text, "Node Details", 676, 420)
     End Sub
 
 End Class

@@ -15,8 +15,8 @@
     <asp:SqlDataSource ID="SqlDataSource1" runat="server" ConnectionString="<%$ ConnectionStrings:WGRDataConnectionString %>"
         SelectCommand="SELECT r.NodeID, r.Timestamp, r.Data, n.Units, n.MinValue, n.MaxValue FROM Readings r INNER JOIN NodeSettings n ON n.NodeID = r.NodeID WHERE r.NodeID BETWEEN @StartNodeID AND @EndNodeID AND r.Timestamp BETWEEN @StartDT AND @EndDT ORDER BY r.NodeID, r.Timestamp DESC">
         <SelectParameters>
-            <asp:ControlParameter Name="StartDT" ControlID="StartDT_TextBox" PropertyName="Text" />
-            <asp:ControlParameter Name="EndDT" ControlID="EndDT_TextBox" PropertyName="Text" />
+            <asp:ControlParameter Name="StartDT" ControlID="StartDT_TextBox" PropertyName="Text" Type="DateTime" />
+            <asp:ControlParameter Name="EndDT" ControlID="EndDT_TextBox" PropertyName="Text" Type="DateTime" />
             <asp:ControlParameter Name="StartNodeID" ControlID="StartNodeID_TextBox" PropertyName="Text" />
             <asp:ControlParameter Name="EndNodeID" ControlID="EndNodeID_TextBox" PropertyName="Text" />
         </SelectParameters>

@@ -67,9 +67,10 @@ Partial Public Class NodeStatus2
                 For n As Integer = 0 To strNodeIdsArray.Length - 1
                     comd.Parameters.AddWithValue(strNodeParams(n), strNodeIdsArray(n).Trim())
                 Next
-                ' The window bounds go to SQL Server as text and are converted there.
-                comd.Parameters.AddWithValue("@StartDT", StartDT_TextBox.Text)
-                comd.Parameters.AddWithValue("@EndDT", EndDT_TextBox.Text)
+                ' The window bounds are read in the web server's culture, as they were written, and
+                ' sent as dates.
+                comd.Parameters.AddWithValue("@StartDT", CDate(StartDT_TextBox.Text))
+                comd.Parameters.AddWithValue("@EndDT", CDate(EndDT_TextBox.Text))
                 Dim sdr As SqlClient.SqlDataReader = comd.ExecuteReader
 
                 Dim dt As New DataTable
@@ -102,6 +103,7 @@ Partial Public Class NodeStatus2
             FillNodeList()
 
         End If
+        ErrorDisplay_Label.Text = ""
 
     End Sub
 
@@ -110,6 +112,8 @@ Partial Public Class NodeStatus2
         ' file, not just the current page.
         GridView1.AllowPaging = False
         Update()
+        ' A failed query shows its error on the page instead of sending a file.
+        If ErrorDisplay_Label.Text <> "" Then GridView1.AllowPaging = True : Exit Sub
         Response.Clear()
 
         Response.AddHeader("content-disposition", "attachment;filename=FileName.xls")
@@ -175,10 +179,9 @@ Partial Public Class NodeStatus2
     End Sub
 
     Protected Sub AllNodes_CheckBox_CheckedChanged(sender As Object, e As System.EventArgs) Handles AllNodes_CheckBox.CheckedChanged
-        If AllNodes_CheckBox.Checked = True Then
+        If AllNodes_CheckBox.Checked = True AndAlso StartNodeID_DropDownList.Items.Count > 0 Then
             SelectedNodeID_TextBox.Text = ""
             Dim strtmp As String = ""
-            ' Reads Items(0) first, so the list must hold at least one node.
             strTmp = StartNodeID_DropDownList.Items(0).Text.Split("-")(0)
             Dim i As Integer
             For i = 1 To StartNodeID_DropDownList.Items.Count - 1

@@ -109,10 +109,10 @@ Public Class NodeStatus1
 
                 connection.Open()
                 command = New SqlCommand(sql, connection)
-                ' Both dates are passed as text, and SQL Server converts them for the comparison.
-                ' BETWEEN includes both ends of the range.
-                command.Parameters.AddWithValue("@StartDT", StartDT_TextBox.Text)
-                command.Parameters.AddWithValue("@EndDT", EndDT_TextBox.Text)
+                ' Both dates are read in the web server's culture and sent as dates. BETWEEN
+                ' includes both ends of the range.
+                command.Parameters.AddWithValue("@StartDT", CDate(StartDT_TextBox.Text))
+                command.Parameters.AddWithValue("@EndDT", CDate(EndDT_TextBox.Text))
 
                 Dim reader As SqlDataReader = command.ExecuteReader()
 
@@ -233,7 +233,7 @@ Public Class NodeStatus1
     End Sub
 
     Protected Sub AllNodes_CheckBox_CheckedChanged(sender As Object, e As EventArgs) Handles AllNodes_CheckBox.CheckedChanged
-        If AllNodes_CheckBox.Checked = True Then
+        If AllNodes_CheckBox.Checked = True AndAlso StartNodeID_DropDownList.Items.Count > 0 Then
 
             SelectedNodeID_TextBox.Text = ""
 

@@ -110,10 +110,10 @@ Public Class Table_ST
                 connection.Open()
 
                 Dim command As New SqlCommand(query, connection)
-                ' The dates are sent as text and SQL Server converts them for the comparison.
-                ' BETWEEN includes both ends.
-                command.Parameters.AddWithValue("@StartDT", StartDT_TextBox.Text)
-                command.Parameters.AddWithValue("@EndDT", EndDT_TextBox.Text)
+                ' The dates are read in the web server's culture and sent as dates. BETWEEN
+                ' includes both ends.
+                command.Parameters.AddWithValue("@StartDT", CDate(StartDT_TextBox.Text))
+                command.Parameters.AddWithValue("@EndDT", CDate(EndDT_TextBox.Text))
 
                 Dim reader As SqlDataReader = command.ExecuteReader()
 
@@ -175,6 +175,8 @@ Public Class Table_ST
             ' page.
             GridView1.AllowPaging = False
             Update(Session("SortField"), Session("SortType"))
+            GridView1.DataSource = SortDataTable(GridView1.DataSource, True)
+            GridView1.DataBind()
 
             Response.Clear()
             Response.AddHeader("content-disposition", "attachment;filename=FileName.xls")
@@ -192,7 +194,7 @@ Public Class Table_ST
             GridView1.AllowPaging = True
             globalObject.Log("exit Export_Button_Click()", "WGRWebApp", "Table.aspx.vb")
 
-        Catch ex As Exception
+        Catch ex As Exception When Not TypeOf ex Is System.Threading.ThreadAbortException
             globalObject.WriteToEventLog(ex.Message, EventLogEntryType.Error)
             ErrorDisplay_Label.Text = globalObject.Error_Message
             globalObject.Log(ex.Message, "WGRWebApp", "Table.aspx.vb")
@@ -280,15 +282,17 @@ Public Class Table_ST
         GridView1.PageIndex = e.NewPageIndex
         ' The grid's data is not kept between postbacks, so it is queried again for the new page.
         Update(Session("SortField"), Session("SortType"))
+        GridView1.DataSource = SortDataTable(GridView1.DataSource, True)
+        GridView1.DataBind()
     End Sub
 
     Protected Sub AllNodes_CheckBox_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles AllNodes_CheckBox.CheckedChanged
 
-        If AllNodes_CheckBox.Checked Then
+        If AllNodes_CheckBox.Checked AndAlso StartNodeID_DropDownList.Items.Count > 0 Then
             SelectedNodeID_TextBox.Text = ""
             Dim i As Integer
             Dim Nodeid_str As String = ""
-            ' Needs at least one item in the list. With items "3-A" and "7-B" the result is "3,7".
+            ' With items "3-A" and "7-B" the result is "3,7".
             Nodeid_str = StartNodeID_DropDownList.Items(0).Text.Split("-")(0)
             For i = 1 To StartNodeID_DropDownList.Items.Count - 1
                 Nodeid_str = Nodeid_str & "," & StartNodeID_DropDownList.Items(i).Text.Split("-")(0)

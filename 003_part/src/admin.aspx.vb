@@ -30,9 +30,8 @@ Partial Class admin
         Else
             Response.Redirect("login.aspx?ReturnUrl=%2fAdmin.aspx")
         End If
-        ' RefreshPage only appends items, so every caller clears the target list box before
-        ' calling it again.
-        RefreshPage()
+        ' On a postback both lists come back from view state with the user's selection.
+        If Not IsPostBack Then RefreshPage()
 
 
         If Not IsPostBack Then
@@ -57,6 +56,8 @@ Partial Class admin
     End Sub
 
     Private Sub RefreshPage()
+        ServiceListBox.Items.Clear()
+        LogFilesListBox.Items.Clear()
         Dim services As ServiceController() = ServiceController.GetServices()
         Dim serviceStatus As String
         For Each service As ServiceController In services
@@ -109,6 +110,7 @@ Partial Class admin
     End Sub
 
     Protected Sub OpenButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OpenButton.Click
+        If LogFilesListBox.SelectedItem Is Nothing Then Exit Sub
         Dim fileName As String = LogFilesListBox.SelectedItem.Text
         Response.Write("<script>window.open('log/" & fileName & "', 'title', 'scrollbars=1,toolbar=no,menubar=no');</script>")
         LogFilesListBox.Items.Clear()
@@ -117,8 +119,9 @@ Partial Class admin
 
     Protected Sub StartButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles StartButton.Click
         ' Service items read "name:status", so the name is the text before the first colon. For
-        ' example, "DataCollectorService:Running" gives "DataCollectorService". A selected item is
-        ' required.
+        ' example, "DataCollectorService:Running" gives "DataCollectorService". With no item
+        ' selected nothing is done.
+        If ServiceListBox.SelectedItem Is Nothing Then Exit Sub
         Dim SlieName() As String = Split(ServiceListBox.SelectedItem.Text, ":")
         Dim serviceName As String = SlieName(0)
 
@@ -138,6 +141,7 @@ Partial Class admin
     End Sub
 
     Protected Sub StopButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles StopButton.Click
+        If ServiceListBox.SelectedItem Is Nothing Then Exit Sub
         Dim SlieName() As String = Split(ServiceListBox.SelectedItem.Text, ":")
         Dim serviceName As String = SlieName(0)
 
@@ -152,6 +156,7 @@ Partial Class admin
     End Sub
 
     Protected Sub DeleteButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles DeleteButton.Click
+        If LogFilesListBox.SelectedItem Is Nothing Then Exit Sub
         Dim fileName As String = LogFilesListBox.SelectedItem.Text
 
         If (fileName <> "") Then
@@ -176,12 +181,12 @@ Partial Class admin
         Try
             conn = New SqlConnection(connString)
             conn.Open()
-            ' BETWEEN includes both ends. The bounds go in as text, so SQL Server converts them to
-            ' the column type. Text it cannot convert raises an error, which is logged below.
+            ' BETWEEN includes both ends. The bounds are read in the web server's culture and sent as
+            ' dates. Text that is no date raises an error, which is logged and shown below.
             SQLstring = "DELETE FROM [WGRData].[dbo].[Readings] where [Timestamp] between @StartDT and @EndDT"
             sqlCmd = New SqlCommand(SQLstring, conn)
-            sqlCmd.Parameters.AddWithValue("@StartDT", StartDT_TextBox.Text)
-            sqlCmd.Parameters.AddWithValue("@EndDT", EndDT_TextBox.Text)
+            sqlCmd.Parameters.AddWithValue("@StartDT", CDate(StartDT_TextBox.Text))
+            sqlCmd.Parameters.AddWithValue("@EndDT", CDate(EndDT_TextBox.Text))
             Dim objstr As Object = sqlCmd.ExecuteScalar
             sqlCmd = Nothing
 
@@ -189,8 +194,8 @@ Partial Class admin
             ' statement fails.
             SQLstring = "DELETE FROM [WGRData].[dbo].[Diagnostic] where [Timestamp] between @StartDT and @EndDT"
             Dim sqlCmd1 As SqlCommand = New SqlCommand(SQLstring, conn)
-            sqlCmd1.Parameters.AddWithValue("@StartDT", StartDT_TextBox.Text)
-            sqlCmd1.Parameters.AddWithValue("@EndDT", EndDT_TextBox.Text)
+            sqlCmd1.Parameters.AddWithValue("@StartDT", CDate(StartDT_TextBox.Text))
+            sqlCmd1.Parameters.AddWithValue("@EndDT", CDate(EndDT_TextBox.Text))
             Dim objstr1 As Object = sqlCmd1.ExecuteScalar
             sqlCmd1 = Nothing
 
@@ -200,11 +205,13 @@ Partial Class admin
                 conn.Close()
             End If
             globalObject.WriteToEventLog(ex.Message, EventLogEntryType.Error)
+            Response.Write("<script>alert('" & globalObject.Error_Message & "');</script>")
         End Try
 
     End Sub
 
     Protected Sub Button7_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button7.Click
+        If ListBox1.SelectedItem Is Nothing Then Exit Sub
         Dim filename As String = ListBox1.SelectedItem.Text
         Dim sr As StreamReader = New StreamReader(filename)
         TextBox1.Text = sr.ReadToEnd()

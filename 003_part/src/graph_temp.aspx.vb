@@ -81,7 +81,11 @@ Partial Class Graph_temp
         SelectedNodeID_TextBox.Text = NodeID
 
         AddNode()
-        Dim fullFilePath As String = FilePath + "\" + "NodeTemp_" + SiteID + "_" + NodeID + ".png"
+        ' The image is kept inside the site's folder: FP names a folder under it.
+        Dim fullFilePath As String = IO.Path.GetFullPath(IO.Path.Combine(Request.PhysicalApplicationPath, (FilePath + "\" + "NodeTemp_" + SiteID + "_" + NodeID + ".png").Replace("\"c, IO.Path.DirectorySeparatorChar)))
+        If Not fullFilePath.StartsWith(Request.PhysicalApplicationPath, StringComparison.Ordinal) Then
+            Exit Sub
+        End If
 
         Chart1.Save(fullFilePath)
 
@@ -147,8 +151,8 @@ Partial Class Graph_temp
 
                 NodeName = ""
                 Dim command_New As SqlCommand = New SqlCommand(sql, connWGRDATA_NEW)
-                command_New.Parameters.AddWithValue("@StartDT", StartDT_TextBox.Text)
-                command_New.Parameters.AddWithValue("@EndDT", EndDT_TextBox.Text)
+                command_New.Parameters.AddWithValue("@StartDT", CDate(StartDT_TextBox.Text))
+                command_New.Parameters.AddWithValue("@EndDT", CDate(EndDT_TextBox.Text))
                 Dim reader_NEW As SqlDataReader = command_New.ExecuteReader
 
                 If (reader_NEW.HasRows = False) Then
@@ -200,7 +204,7 @@ Partial Class Graph_temp
                     End If
 
 
-                ElseIf TotalRowCount > 1500 Then
+                Else
                     Chart1.Series(SeriesName).Type = CType(2, SeriesChartType)
                     Chart1.Series(SeriesName).ShadowOffset = 0
                     Chart1.ChartAreas("Default").AxisX.IntervalType = DateTimeIntervalType.Days
@@ -249,20 +253,20 @@ Partial Class Graph_temp
         Dim NodeList As New List(Of Int32)
         Dim globalObj As CGlobal
 
-        sql = "IF EXISTS(SELECT TABLE_NAME FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'tmptable33') DROP TABLE tmptable33 " & _
-            "SELECT     NodeID, MAX([timestamp]) AS [timestamp] into [tmptable33] FROM wgrdata.dbo.Node_Status_and_Health where timestamp between @StartDT and @EndDT " & _
+        sql = "IF EXISTS(SELECT TABLE_NAME FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = '#tmptable33') DROP TABLE #tmptable33 " & _
+            "SELECT     NodeID, MAX([timestamp]) AS [timestamp] into #tmptable33 FROM wgrdata.dbo.Node_Status_and_Health where timestamp between @StartDT and @EndDT " & _
             " GROUP BY NodeID " & _
-            "select Node_Status_and_Health.nodeid, tmptable33.timestamp,  wgrdata.dbo.Node_Status_and_Health.Temperature " & _
-            "from tmptable33 INNER join wgrdata.dbo.Node_Status_and_Health ON wgrdata.dbo.Node_Status_and_Health.nodeID = tmptable33.nodeid And " & _
-            "wgrdata.dbo.Node_Status_and_Health.timestamp=tmptable33.timestamp " & _
+            "select Node_Status_and_Health.nodeid, #tmptable33.timestamp,  wgrdata.dbo.Node_Status_and_Health.Temperature " & _
+            "from #tmptable33 INNER join wgrdata.dbo.Node_Status_and_Health ON wgrdata.dbo.Node_Status_and_Health.nodeID = #tmptable33.nodeid And " & _
+            "wgrdata.dbo.Node_Status_and_Health.timestamp=#tmptable33.timestamp " & _
             "where Node_Status_and_Health.NodeID in (" + ssSql.ToString() + ") " & _
             " order by Node_Status_and_Health.Temperature DESC"
         Try
             Using connWGRDATA As SqlConnection = New SqlConnection(connectionString)
                 connWGRDATA.Open()
                 Dim command As SqlCommand = New SqlCommand(sql, connWGRDATA)
-                command.Parameters.AddWithValue("@StartDT", stDatetime)
-                command.Parameters.AddWithValue("@EndDT", edDatetime)
+                command.Parameters.AddWithValue("@StartDT", CDate(stDatetime))
+                command.Parameters.AddWithValue("@EndDT", CDate(edDatetime))
                 Dim reader As SqlDataReader = command.ExecuteReader
 
                 If (reader.HasRows = False) Then
@@ -381,7 +385,7 @@ Partial Class Graph_temp
     End Sub
 
     Protected Sub AllNodes_CheckBox_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles AllNodes_CheckBox.CheckedChanged
-        If (AllNodes_CheckBox.Checked = True) Then
+        If (AllNodes_CheckBox.Checked = True AndAlso StartNodeID_DropDownList.Items.Count > 0) Then
             SelectedNodeID_TextBox.Text = ""
             Dim allNodes As String = ""
             Dim NodeNameSplit As String() = StartNodeID_DropDownList.Items(0).Text.Split("-"c)

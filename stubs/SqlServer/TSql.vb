@@ -8,7 +8,7 @@ Public Module TSql
     Private ReadOnly US As CultureInfo = CultureInfo.GetCultureInfo("en-US")
     Private ReadOnly DateText As New Regex("^\s*(\d{1,2}/\d{1,2}/\d{4}|\d{4}-\d{1,2}-\d{1,2})([ T]\d{1,2}:\d{2}(:\d{2}(\.\d+)?)?(\s*[AP]M)?)?\s*$", RegexOptions.IgnoreCase)
     Private ReadOnly Prefix As New Regex("(\[?\b(TALVITRAData|WGRData)\b\]?\s*\.\s*)?\[?\bdbo\b\]?\s*\.\s*|\bsys\s*\.\s*(?=fn_varbintohexstr)", RegexOptions.IgnoreCase)
-    Private ReadOnly IfExistsDrop As New Regex("IF\s+EXISTS\s*\(\s*SELECT\s+TABLE_NAME\s+FROM\s+INFORMATION_SCHEMA\.TABLES\s+WHERE\s+TABLE_NAME\s*=\s*'[^']*'\s*\)\s*DROP\s+TABLE\s+(\[?\w+\]?)", RegexOptions.IgnoreCase)
+    Private ReadOnly IfExistsDrop As New Regex("IF\s+EXISTS\s*\(\s*SELECT\s+TABLE_NAME\s+FROM\s+INFORMATION_SCHEMA\.TABLES\s+WHERE\s+TABLE_NAME\s*=\s*'[^']*'\s*\)\s*DROP\s+TABLE\s+(\[?#?\w+\]?)", RegexOptions.IgnoreCase)
     Private ReadOnly Token As New Regex("'(?:[^']|'')*'|\[[^\]]*\]|--[^\n]*|[A-Za-z_@#][\w@#$]*|0x[0-9A-Fa-f]*|\d+(\.\d+)?|.", RegexOptions.Singleline)
     Private ReadOnly Top As New Regex("\bTOP\s*\(?\s*(\d+)\s*\)?", RegexOptions.IgnoreCase)
     Private ReadOnly StatementStart As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {"SELECT", "INSERT", "UPDATE", "DELETE", "DROP", "CREATE", "IF"}
@@ -37,6 +37,7 @@ Public Module TSql
                 If d IsNot Nothing Then t = "'" & d & "'"
             End If
             If t.StartsWith("0x") Then t = "X'" & t.Substring(2) & "'"
+            If t.StartsWith("#") Then t = "[" & t & "]"
             If t = "(" Then depth += 1
             If t = ")" Then depth -= 1
             Dim word As String = t.ToUpperInvariant()
@@ -71,11 +72,11 @@ Public Module TSql
         statements.Add(text)
     End Sub
 
-    ' SELECT a, b INTO [t] FROM ... becomes CREATE TABLE t AS SELECT a, b FROM ...
+    ' SELECT a, b INTO [t] FROM ... becomes CREATE TABLE t AS SELECT a, b FROM ...; a #t is a TEMP table.
     Private Function SelectInto(ByVal text As String) As String
-        Dim m As Match = Regex.Match(text, "^SELECT\b(.*?)\bINTO\s+(\[?\w+\]?)\s+(FROM\b.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+        Dim m As Match = Regex.Match(text, "^SELECT\b(.*?)\bINTO\s+(\[?#?\w+\]?)\s+(FROM\b.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         If Not m.Success Then Return text
-        Return "CREATE TABLE " & m.Groups(2).Value & " AS SELECT" & m.Groups(1).Value & " " & m.Groups(3).Value
+        Return If(m.Groups(2).Value.Contains("#"), "CREATE TEMP TABLE ", "CREATE TABLE ") & m.Groups(2).Value & " AS SELECT" & m.Groups(1).Value & " " & m.Groups(3).Value
     End Function
 
     ' TOP n / TOP(n) becomes LIMIT n; each arm of a UNION keeps its own limit.
