@@ -130,19 +130,19 @@ Partial Public Class NodeDetails
                         ' Parsing is positional. Fewer than eight entries, or an entry without
                         ' "=", throws IndexOutOfRangeException, and Page_Load has no handler for
                         ' it.
-                        Dim NodeCongfidDetailArray() As String = NodeInfo1.NodeConfigDetail.Split(",")
+                        Dim NodeConfigDetailArray() As String = NodeInfo1.NodeConfigDetail.Split(",")
                         ' CDbl fails when the GC key is present but its value is blank.
-                        If NodeCongfidDetailArray(0).Split("=")(0) <> "" Then
-                            Me.CurrentGainConstant = CDbl(NodeCongfidDetailArray(0).Split("=")(1))
+                        If NodeConfigDetailArray(0).Split("=")(0) <> "" Then
+                            Me.CurrentGainConstant = CDbl(NodeConfigDetailArray(0).Split("=")(1))
                         End If
 
-                        P1_TextBox.Text = NodeCongfidDetailArray(1).Split("=")(1)
-                        P2_TextBox.Text = NodeCongfidDetailArray(2).Split("=")(1)
-                        V1_TextBox.Text = NodeCongfidDetailArray(3).Split("=")(1)
-                        V2_TextBox.Text = NodeCongfidDetailArray(4).Split("=")(1)
-                        POffset_TextBox.Text = NodeCongfidDetailArray(5).Split("=")(1)
-                        VOffset_TextBox.Text = NodeCongfidDetailArray(6).Split("=")(1)
-                        WTRType_DropDownList.Text = NodeCongfidDetailArray(7).Split("=")(1)
+                        P1_TextBox.Text = NodeConfigDetailArray(1).Split("=")(1)
+                        P2_TextBox.Text = NodeConfigDetailArray(2).Split("=")(1)
+                        V1_TextBox.Text = NodeConfigDetailArray(3).Split("=")(1)
+                        V2_TextBox.Text = NodeConfigDetailArray(4).Split("=")(1)
+                        POffset_TextBox.Text = NodeConfigDetailArray(5).Split("=")(1)
+                        VOffset_TextBox.Text = NodeConfigDetailArray(6).Split("=")(1)
+                        WTRType_DropDownList.Text = NodeConfigDetailArray(7).Split("=")(1)
 
                         If WTRType_DropDownList.Text = "K" Then
                             Me.Responsitivity_CheckBox.Enabled = False
@@ -175,7 +175,7 @@ Partial Public Class NodeDetails
                             Me.EnableOffset(False)
                         End If
 
-                        WTRType_DropDownList.Text = NodeCongfidDetailArray(7).Split("=")(1)
+                        WTRType_DropDownList.Text = NodeConfigDetailArray(7).Split("=")(1)
 
                     Else
                         Me.Offset_CheckBox.Checked = False
@@ -214,9 +214,9 @@ Partial Public Class NodeDetails
 
         Dim CurrentGainConst As Double = 1.0
         If NodeInfo1.NodeConfigDetail <> "" Then
-            Dim NodeCongfidDetailArray() As String = NodeInfo1.NodeConfigDetail.Split(",")
-            If NodeCongfidDetailArray(0).Split("=")(0) <> "" Then
-                CurrentGainConst = CDbl(NodeCongfidDetailArray(0).Split("=")(1))
+            Dim NodeConfigDetailArray() As String = NodeInfo1.NodeConfigDetail.Split(",")
+            If NodeConfigDetailArray(0).Split("=")(0) <> "" Then
+                CurrentGainConst = CDbl(NodeConfigDetailArray(0).Split("=")(1))
             End If
         End If
         Return CurrentGainConst
@@ -265,7 +265,7 @@ Partial Public Class NodeDetails
                 Dim WTRMin As Double = 0.0
                 Dim WTRMax As Double = 100.0
                 Dim WTRRefV1 As Double = 0.0
-                Dim WTRRefV2 As Double = 5.16
+                Dim WTRRefV2 As Double = WTR_5V
                 Dim WTROffsetV As Double = 0
                 Dim WTROffsetP As Double = 0
 
@@ -273,19 +273,19 @@ Partial Public Class NodeDetails
 
                 If WTRType_DropDownList.Text = "5" Then
                     WTRRefV1 = 0.0
-                    WTRRefV2 = 5.16
+                    WTRRefV2 = WTR_5V
                     DeviceType = "WTR_5V"
                 ElseIf WTRType_DropDownList.Text = "10" Then
                     WTRRefV1 = 0.0
-                    WTRRefV2 = 10.35
+                    WTRRefV2 = WTR_10V
                     DeviceType = "WTR_10V"
                 ElseIf WTRType_DropDownList.Text = "20" Then
                     WTRRefV1 = 0.0
-                    WTRRefV2 = 20.64
+                    WTRRefV2 = WTR_20mA
                     DeviceType = "WTR_20mA"
                 ElseIf WTRType_DropDownList.Text = "4" Then
                     WTRRefV1 = 0.0
-                    WTRRefV2 = 4.16
+                    WTRRefV2 = WTR_OPT1_2
                     DeviceType = "WTR_OPT1-2"
                 ElseIf WTRType_DropDownList.Text = "K" Then
 
@@ -297,14 +297,14 @@ Partial Public Class NodeDetails
                     If Me.Offset_CheckBox.Enabled And Me.Offset_CheckBox.Checked Then
 
                         Dim OffsetV As Double
-                        Dim OffestP As Double
+                        Dim OffsetP As Double
                         Dim ColdJunctionT As Double
 
                         If Me.VOffset_TextBox.Text <> "" Then
                             OffsetV = Me.VOffset_TextBox.Text
                         End If
                         If Me.POffset_TextBox.Text <> "" Then
-                            OffestP = Me.POffset_TextBox.Text
+                            OffsetP = Me.POffset_TextBox.Text
                         End If
 
                         ' A blank cold junction box throws here. The outer Catch shows the error
@@ -315,7 +315,7 @@ Partial Public Class NodeDetails
                             ' VOffset is passed as Tmeasured and POffset as Tdesired. FormatNumber
                             ' rounds to 4 decimals and returns text, which is converted back to
                             ' Double.
-                            CurrentGainConst = FormatNumber(Me.CalculateGainConstant(OffsetV, OffestP, ColdJunctionT), 4)
+                            CurrentGainConst = FormatNumber(Me.CalculateGainConstant(OffsetV, OffsetP, ColdJunctionT), 4)
                         Else
                             ' If no desired value is typed, the gain already stored for this node
                             ' is kept.
@@ -343,7 +343,6 @@ Partial Public Class NodeDetails
                     WTRRefV2 = 0.0
                 End If
 
-                'end K code placed here.
 
 
                 'if not the above value replaced with values from text boxes
@@ -553,11 +552,11 @@ Partial Public Class NodeDetails
                 If NodeDelta_CheckBox.Checked = False Then
                     'for later id with node delta we use actual value to change base.
                     If WTRType_DropDownList.Text = "10" Then
-                        MaxValue = MaxValue * 10.35
+                        MaxValue = MaxValue * WTR_10V
                     ElseIf WTRType_DropDownList.Text = "5" Then
-                        MaxValue = MaxValue * 5.16
+                        MaxValue = MaxValue * WTR_5V
                     ElseIf WTRType_DropDownList.Text = "20" Then
-                        MaxValue = MaxValue * 20.64
+                        MaxValue = MaxValue * WTR_20mA
                     ElseIf WTRType_DropDownList.Text = "4" Then
                         MaxValue = MaxValue * 1.0
                     ElseIf WTRType_DropDownList.Text = "K" Then
@@ -606,17 +605,17 @@ Partial Public Class NodeDetails
 
                     'Call update
                     If ExistingNodeIDList.Contains(NodeIDList(NodeIDCheck)) Then
-                        Dim Request As New SqlClient.SqlCommand(sql, con)
-                        Request.Parameters.AddWithValue("@Description", NameTextBox.Text)
-                        Request.Parameters.AddWithValue("@Units", Units)
-                        Request.Parameters.AddWithValue("@LCL", LCL)
-                        Request.Parameters.AddWithValue("@UCL", UCL)
-                        Request.Parameters.AddWithValue("@DeviceID", DeviceID_TextBox.Text)
-                        Request.Parameters.AddWithValue("@NodeDetail", NodeDetail)
-                        Request.Parameters.AddWithValue("@NodeConfigDetail", NodeConfigDetail.ToString)
-                        Request.Parameters.AddWithValue("@DeviceType", DeviceType)
+                        Dim command As New SqlClient.SqlCommand(sql, con)
+                        command.Parameters.AddWithValue("@Description", NameTextBox.Text)
+                        command.Parameters.AddWithValue("@Units", Units)
+                        command.Parameters.AddWithValue("@LCL", LCL)
+                        command.Parameters.AddWithValue("@UCL", UCL)
+                        command.Parameters.AddWithValue("@DeviceID", DeviceID_TextBox.Text)
+                        command.Parameters.AddWithValue("@NodeDetail", NodeDetail)
+                        command.Parameters.AddWithValue("@NodeConfigDetail", NodeConfigDetail.ToString)
+                        command.Parameters.AddWithValue("@DeviceType", DeviceType)
 
-                        Dim Result As Object = Request.ExecuteScalar()
+                        command.ExecuteScalar()
 
                         ' Every updated node takes the typed description. Description is cleared
                         ' after the first write, so later inserts fall back to "NodeID n".
@@ -660,16 +659,16 @@ Partial Public Class NodeDetails
                     'Call update
                     If Not ExistingNodeIDList.Contains(NodeIDList(NodeIDCheck)) Then
 
-                        Dim Request As New SqlClient.SqlCommand(sql, con)
-                        Request.Parameters.AddWithValue("@Description", Description)
-                        Request.Parameters.AddWithValue("@Units", Units)
-                        Request.Parameters.AddWithValue("@LCL", LCL)
-                        Request.Parameters.AddWithValue("@UCL", UCL)
-                        Request.Parameters.AddWithValue("@NodeDetail", NodeDetail)
-                        Request.Parameters.AddWithValue("@NodeConfigDetail", NodeConfigDetail.ToString)
-                        Request.Parameters.AddWithValue("@DeviceType", DeviceType)
+                        Dim command As New SqlClient.SqlCommand(sql, con)
+                        command.Parameters.AddWithValue("@Description", Description)
+                        command.Parameters.AddWithValue("@Units", Units)
+                        command.Parameters.AddWithValue("@LCL", LCL)
+                        command.Parameters.AddWithValue("@UCL", UCL)
+                        command.Parameters.AddWithValue("@NodeDetail", NodeDetail)
+                        command.Parameters.AddWithValue("@NodeConfigDetail", NodeConfigDetail.ToString)
+                        command.Parameters.AddWithValue("@DeviceType", DeviceType)
 
-                        Dim Result As Object = Request.ExecuteScalar()
+                        command.ExecuteScalar()
 
                         ' Cleared after the first insert, so later new IDs get the "NodeID n"
                         ' default.
@@ -700,10 +699,9 @@ Partial Public Class NodeDetails
     ''' <summary>
     ''' Scales the stored gain by (E(Tdesired) - E(Tcj)) / (E(Tmeasured) - E(Tcj)), where E is the
     ''' polynomial plus the exponential term below. With an old gain of 1.0 and differences of 2.0
-    ''' and 1.6, the result is 1.25. The return type is undeclared, so the result comes back as
-    ''' Object.
+    ''' and 1.6, the result is 1.25.
     ''' </summary>
-    Private Function CalculateGainConstant(ByVal Tmeasured As Double, ByVal Tdesired As Double, ByVal Tcoldjunction As Double)
+    Private Function CalculateGainConstant(ByVal Tmeasured As Double, ByVal Tdesired As Double, ByVal Tcoldjunction As Double) As Double
 
         Dim CurrentGainConst As Double = 1.0
 
@@ -715,7 +713,6 @@ Partial Public Class NodeDetails
 
         Dim NASAPoly As New List(Of Double)
 
-        Dim TypeOfK As String = "0-1372"
         'X =  Temperature Celsius
         'Y = voltage in milli volts
 
@@ -745,7 +742,6 @@ Partial Public Class NodeDetails
 
         End If
 
-        Dim Y2 As Double
         Dim Epsilon As Double
         Dim FuncTmeasured As Double
         Dim FuncTdesired As Double
@@ -756,7 +752,6 @@ Partial Public Class NodeDetails
         a2 = 126.9686
         Epsilon = a0 * Math.Exp(a1 * ((Tvalue - a2) ^ 2))
 
-        Y2 = 0.0
         Tvalue = Tmeasured
         'measured temp
         FuncTmeasured = (NASAPoly(0) _
@@ -802,7 +797,7 @@ Partial Public Class NodeDetails
            + (a0 * Math.Exp(a1 * ((Tvalue - a2) ^ 2))))
 
         Dim Poffset As Integer = CInt((((FuncTmeasured - FuncTcoldjunction) * 30.366) + 2.0800) * 15753.846153846152)
-        Dim Theta As Object = FuncTdesired - FuncTcoldjunction
+        Dim Theta As Double = FuncTdesired - FuncTcoldjunction
         ' A zero difference here would divide by zero. In that case the message is shown and 1.0
         ' is returned.
         If Theta = 0 Then
