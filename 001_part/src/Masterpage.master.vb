@@ -49,7 +49,6 @@ Partial Class MasterPage
                 Dim NodeID As Integer = 0
                 Dim nodevalue As Boolean = False
                 Dim systemAlarm As Boolean = False
-                Dim sqlFormattedDate As String = ""
 
 
                 ' Columns are read by position: column 0 is the node ID and column 1 is the flag.
@@ -92,13 +91,11 @@ Partial Class MasterPage
     Private Function GetNodeDetail(ByVal NodeID As Integer) As String
         Try
             Dim i As Integer = 0
-            Dim detail As String = ""
 
             ' The search is linear, so with duplicate IDs the first match wins.
             For i = 0 To NodeList.Length - 1
                 If NodeID = NodeList(i).NodeID Then
-                    detail = NodeList(i).NodeDetail
-                    Return detail
+                    Return NodeList(i).NodeDetail
                 End If
             Next i
         Catch ex As Exception

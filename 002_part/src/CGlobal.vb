@@ -28,14 +28,13 @@ Public Class CGlobal
                     Dim connectionString = ConfigurationManager.ConnectionStrings("TALVITRADataConnectionString").ConnectionString
                     Dim commandString As String
                     If COMPort(0) = "" Then Exit Sub
-                    commandString = ""
                     ' With no WHERE clause, every SiteSettings row gets the port.
                     commandString = "UPDATE [TALVITRAData].[dbo].[SiteSettings] SET [COMPort] = @COMPort"
                     Using dbEstablishedConnection As New SqlConnection(connectionString)
                         dbEstablishedConnection.Open()
                         Dim commandObject As SqlCommand = New SqlCommand(commandString, dbEstablishedConnection)
                         commandObject.Parameters.AddWithValue("@COMPort", COMPort(0))
-                        Dim strValue = commandObject.ExecuteScalar()
+                        commandObject.ExecuteScalar()
                         dbEstablishedConnection.Close()
                     End Using
                     ' Only the first matching device is used.
@@ -186,7 +185,6 @@ Public Class CGlobal
         Dim commandString As String
         commandString = "SELECT [NodeID] FROM [TALVITRAData].[dbo].[NodeSettings]"
         Dim dbEstablishedConnection As SqlConnection = Nothing
-        Dim closed As Boolean = False
         Dim nodeCollection As New List(Of Integer)
         Try
             dbEstablishedConnection = New SqlConnection(connectionString)
@@ -215,7 +213,6 @@ Public Class CGlobal
         Dim commandString As String
         commandString = "SELECT [NodeID], [MinValue], [MaxValue],[Precision],[NodeDetail],[NodeConfigDetail],[Units],[LCL],[UCL] FROM [TALVITRAData].[dbo].[NodeSettings]"
         Dim dbEstablishedConnection As SqlConnection = Nothing
-        Dim closed As Boolean = False
         ' Has slots 0 to 200, so it holds at most 201 rows. Another row throws, is logged, and the
         ' rows read so far are returned. Unfilled slots keep default values: NodeID 0 and Units
         ' Nothing.
@@ -446,7 +443,6 @@ Public Class CGlobal
 
         Dim connectionString = ConfigurationManager.ConnectionStrings("TALVITRADataConnectionString").ConnectionString
         Dim commandString As String = ""
-        Dim strQueryResult As List(Of Integer) = New List(Of Integer)
 
 
         ' BETWEEN includes both ends. The date strings are read in the web server's culture and
@@ -483,12 +479,11 @@ Public Class CGlobal
     ''' <summary>
     ''' True only when a NodeSettings row has this ID. Any error returns False.
     ''' </summary>
-    Function IsNodeIDExists(ByVal NodeID1 As Integer) As Boolean
+    Function IsNodeIDExists(ByVal NodeID As Integer) As Boolean
         Dim connectionString = ConfigurationManager.ConnectionStrings("TALVITRADataConnectionString").ConnectionString
         Dim commandString As String
-        commandString = "SELECT [NodeID] FROM [TALVITRAData].[dbo].[NodeSettings] where NodeID=" & NodeID1
+        commandString = "SELECT [NodeID] FROM [TALVITRAData].[dbo].[NodeSettings] where NodeID=" & NodeID
         Dim dbEstablishedConnection As SqlConnection = Nothing
-        Dim closed As Boolean = False
         Dim IsExist As Boolean = False
 
         Try
@@ -499,7 +494,7 @@ Public Class CGlobal
             Dim NodeVal As Integer
             While response.Read()
                 NodeVal = CInt(response(0))
-                If NodeVal = NodeID1 Then
+                If NodeVal = NodeID Then
                     IsExist = True
                 End If
             End While
@@ -531,8 +526,6 @@ Public Class CGlobal
         commandString = "SELECT Top(1) " & ReadingType & " FROM [TALVITRAData].[dbo].[WTRReadings] where NodeID=" & DeviceID & " order by [timestamp] desc"
 
         Dim dbEstablishedConnection As SqlConnection = Nothing
-        Dim closed As Boolean = False
-        Dim nodeCollection As New List(Of Integer)
         Try
             dbEstablishedConnection = New SqlConnection(connectionString)
             dbEstablishedConnection.Open()
@@ -579,6 +572,6 @@ Public Class CGlobal
             Log("GetNodeIDDelta() Error;" & ex.Message, "TALVITRAWebApp", "Default.aspx.vb")
         End Try
         ' The string "0" means not found or failed.
-        Return CStr(0)
+        Return "0"
     End Function
 End Class
