@@ -35,7 +35,6 @@ Partial Class AlarmHistory_ST
     Private Sub FillNodeList()
         Dim cmd As SqlCommand
         Dim reader As SqlDataReader
-        Dim dt As DataTable
         Dim csName As String = ConfigurationManager.ConnectionStrings("TALVITRADataConnectionString").ConnectionString
         Dim SqlText As String = ""
 
@@ -101,17 +100,17 @@ Partial Class AlarmHistory_ST
             Exit Sub
         End If
 
-        Dim SignalValueList As List(Of Integer) = globalObject.GetNodeList(Me.SelectedNodeID_TextBox.Text)
+        Dim NodeIDList As List(Of Integer) = globalObject.GetNodeList(Me.SelectedNodeID_TextBox.Text)
 
         NodeList = ""
         Try
 
-            For i = 0 To SignalValueList.Count - 1
+            For i = 0 To NodeIDList.Count - 1
 
                 If NodeList <> "" Then
-                    NodeList = NodeList & "," & SignalValueList(i)
+                    NodeList = NodeList & "," & NodeIDList(i)
                 Else
-                    NodeList = SignalValueList(i)
+                    NodeList = NodeIDList(i)
                 End If
 
             Next

@@ -35,8 +35,7 @@ Public Class AlarmReset_ST
 
                 connection.Open()
                 Dim command As SqlCommand = New SqlCommand(sql, connection)
-                Dim id As Object
-                id = command.ExecuteScalar
+                command.ExecuteScalar()
 
                 command = Nothing
 
@@ -45,7 +44,6 @@ Public Class AlarmReset_ST
 
         Catch ex As Exception
             'Do error logic
-            Dim globalObject As New CGlobal
             ' A failure is logged and shown to the user, and the grid is left as it was.
             globalObject.WriteToEventLog(ex.Message, EventLogEntryType.Error)
             Response.Write("<script>alert('" & globalObject.Error_Message & "');</script>")

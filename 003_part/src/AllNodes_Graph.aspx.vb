@@ -65,9 +65,6 @@ Partial Class AllNodes_Graph
         ' Declare variables needed for this subroutine 
         Dim strSQL As String = ""
         Dim ToolTip As Boolean
-        Dim NumOfDefaults As Integer = 0
-        Dim PointIndex As Integer = 0
-        Dim SeriesIndex As Integer = 0
         Dim myConnection As SqlConnection = Nothing
         ToolTip = Tooltip_CheckBox.Checked
 
@@ -221,7 +218,7 @@ Partial Class AllNodes_Graph
 
             End If
         Else
-            Chart1.Titles("Title2").Text = "Selected Data Point= " & "None"
+            Chart1.Titles("Title2").Text = "Selected Data Point= None"
         End If
     End Sub
 

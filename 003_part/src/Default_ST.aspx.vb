@@ -21,10 +21,6 @@ Public Class Default_ST
     Dim NodeList() As CGlobal.NodeInfo
     Dim CurrentNodeInfo As CGlobal.NodeInfo
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        Dim connStri As String = System.Configuration.ConfigurationManager.ConnectionStrings("WGRDataConnectionString").ConnectionString
-        Dim NodeID As Integer
-        Dim log As String = ""
-        NodeID = 0
         globalObject.Log("Enter Page_Load()", "WGRWebApp", "Default.aspx.vb")
         Try
             If Not Page.IsPostBack Then
@@ -45,9 +41,9 @@ Public Class Default_ST
         Dim Precision3 As Integer
         Dim Precision4 As Integer
         Dim Precision5 As Integer
-        Dim MaxSprec3 As String
-        Dim MaxSprec4 As String
-        Dim MaxSprec5 As String
+        Dim Delta3 As String
+        Dim Delta4 As String
+        Dim Delta5 As String
         Dim Detail3 As String
         Dim Detail4 As String
         Dim Detail5 As String
@@ -57,27 +53,27 @@ Public Class Default_ST
             Dim CurrNodeId As Int32 = DataBinder.Eval(e.Row.DataItem, "NodeID")
             ' Set per row, so a value left by the previous row never carries over.
             EnableVerify = IsVerifyEnabled(CurrNodeId + 2)
-            Dim color3 As String = "OK"
-            Dim color4 As String = "OK"
-            Dim color5 As String = "OK"
+            Dim status3 As String = "OK"
+            Dim status4 As String = "OK"
+            Dim status5 As String = "OK"
             'If verify is enabled for the node and its readings are duplicated
             'the row is shown in the verify color
             If EnableVerify And IsDuplicate(DataBinder.Eval(e.Row.DataItem, "NodeID")) Then
                 e.Row.BackColor = System.Drawing.Color.LightYellow
-                color3 = "Verify"
+                status3 = "Verify"
                 'Shows the color to alarm status
             ElseIf DataBinder.Eval(e.Row.DataItem, "Below_LCL3").ToString = "TRUE" Then
                 e.Row.BackColor = System.Drawing.Color.PeachPuff
-                color3 = "Lower Ctl Limit"
+                status3 = "Lower Ctl Limit"
             ElseIf DataBinder.Eval(e.Row.DataItem, "Above_UCL3").ToString = "TRUE" Then
                 e.Row.BackColor = System.Drawing.Color.PeachPuff
-                color3 = "Upper Ctl Limit"
+                status3 = "Upper Ctl Limit"
                 'If there is no data stored inside the database the node is no longer in use
             ElseIf DataBinder.Eval(e.Row.DataItem, "TimeStamp").ToString = "" Then
                 e.Row.BackColor = System.Drawing.Color.LightGray
-                color3 = "Inactive"
-                color4 = "Inactive"
-                color5 = "Inactive"
+                status3 = "Inactive"
+                status4 = "Inactive"
+                status5 = "Inactive"
                 'No problem found for the row, so it is shown white
             Else
                 e.Row.BackColor = System.Drawing.Color.White
@@ -87,18 +83,18 @@ Public Class Default_ST
             ' row PeachPuff even if it was yellow or grey.
             If (DataBinder.Eval(e.Row.DataItem, "Below_LCL4").ToString = "TRUE") Then
                 e.Row.BackColor = System.Drawing.Color.PeachPuff
-                color4 = "Lower Ctl Limit"
+                status4 = "Lower Ctl Limit"
             ElseIf DataBinder.Eval(e.Row.DataItem, "Above_UCL4").ToString = "TRUE" Then
                 e.Row.BackColor = System.Drawing.Color.PeachPuff
-                color4 = "Upper Ctl Limit"
+                status4 = "Upper Ctl Limit"
             End If
 
             If (DataBinder.Eval(e.Row.DataItem, "Below_LCL5").ToString = "TRUE") Then
                 e.Row.BackColor = System.Drawing.Color.PeachPuff
-                color5 = "Lower Ctl Limit"
+                status5 = "Lower Ctl Limit"
             ElseIf DataBinder.Eval(e.Row.DataItem, "Above_UCL5").ToString = "TRUE" Then
                 e.Row.BackColor = System.Drawing.Color.PeachPuff
-                color5 = "Upper Ctl Limit"
+                status5 = "Upper Ctl Limit"
             End If
 
             'format the readings for the node summary
@@ -112,11 +108,11 @@ Public Class Default_ST
                 Detail4 = ""
                 Detail5 = ""
                 'read the information for that node and its details
-                MaxSprec3 = GetNodeIDDelta(CurrNodeId, Precision3, Detail3)
+                Delta3 = GetNodeIDDelta(CurrNodeId, Precision3, Detail3)
                 'read the node following the current one
-                MaxSprec4 = GetNodeIDDelta(CurrNodeId + 1, Precision4, Detail4)
+                Delta4 = GetNodeIDDelta(CurrNodeId + 1, Precision4, Detail4)
                 'read the second node following the current one
-                MaxSprec5 = GetNodeIDDelta(CurrNodeId + 2, Precision5, Detail5)
+                Delta5 = GetNodeIDDelta(CurrNodeId + 2, Precision5, Detail5)
 
                 'if a precision is known for the node, the reading is formatted with it
                 'and the status is appended
@@ -125,14 +121,14 @@ Public Class Default_ST
                     If Not myLabel Is Nothing Then
                         ' For example, 12.3456 at precision 2 shows as "12.35    -OK". Grouping
                         ' and decimal signs follow the current culture.
-                        myLabel.Text = FormatNumber(DataBinder.Eval(e.Row.DataItem, "Reading3"), Precision3, , , ) + "    -" & color3
+                        myLabel.Text = FormatNumber(DataBinder.Eval(e.Row.DataItem, "Reading3"), Precision3, , , ) + "    -" & status3
                     End If
                 End If
 
                 If (Precision4 <> -1) Then
                     myLabel = CType(e.Row.FindControl("lblReading4"), Label)
                     If Not myLabel Is Nothing Then
-                        myLabel.Text = FormatNumber(DataBinder.Eval(e.Row.DataItem, "Reading4"), Precision4, , , ) + "    -" & color4
+                        myLabel.Text = FormatNumber(DataBinder.Eval(e.Row.DataItem, "Reading4"), Precision4, , , ) + "    -" & status4
                     End If
                 End If
 
@@ -140,7 +136,7 @@ Public Class Default_ST
                 If (Precision5 <> -1) Then
                     myLabel = CType(e.Row.FindControl("lblReading5"), Label)
                     If Not myLabel Is Nothing Then
-                        myLabel.Text = FormatNumber(DataBinder.Eval(e.Row.DataItem, "Reading5"), Precision5, , , ) + "    -" & color5
+                        myLabel.Text = FormatNumber(DataBinder.Eval(e.Row.DataItem, "Reading5"), Precision5, , , ) + "    -" & status5
                     End If
                 End If
             End If
@@ -262,10 +258,10 @@ Public Class Default_ST
 
             Dim reader As SqlClient.SqlDataReader
             Dim NodeList As List(Of Integer) = globalObject.GetNodeIDListFromDB()
-            Dim stri As String = System.Configuration.ConfigurationManager.ConnectionStrings("WGRDataConnectionString").ConnectionString
+            Dim connectionString As String = System.Configuration.ConfigurationManager.ConnectionStrings("WGRDataConnectionString").ConnectionString
             Dim sb As New System.Text.StringBuilder
             i = 0
-            connection = New SqlClient.SqlConnection(stri)
+            connection = New SqlClient.SqlConnection(connectionString)
             ' Builds one SELECT per node, joined with UNION ALL. For example, three nodes give
             ' three selects, two UNION ALLs and the parameters @NodeID0 to @NodeID2. With no nodes
             ' the command text is empty, the call fails and is logged, and no row is flagged for

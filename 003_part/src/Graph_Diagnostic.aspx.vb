@@ -54,12 +54,11 @@ Partial Class Graph_Diagnostic_ST
     Private Sub AddNode()
         Dim WGRDataConnectionString As String = ConfigurationManager.ConnectionStrings("WGRDataConnectionString").ConnectionString()
         Dim sSQL As String = ""
-        Dim X As Integer = 0
         Const source_name As String = "WGRWebApp"
         'Now, add the x node data
         Dim NodeIDList As List(Of Integer) = globalObject.GetNodeIDListFromDB()
         Dim i As Integer = 0
-        Dim k As Integer = 0 ' Node ID
+        Dim NodeID As Integer = 0
         Dim objConn1 As SqlConnection = Nothing
         Try
             Dim NodeDescription As String = ""
@@ -68,19 +67,19 @@ Partial Class Graph_Diagnostic_ST
             objConn1.Open()
 
             For i = 0 To NodeIDList.Count - 1
-                k = NodeIDList(i)
+                NodeID = NodeIDList(i)
 
                 ' BETWEEN includes both ends of the window. The bounds are read as dates here and
                 ' sent as dates.
                 sSQL = "SELECT WTRReadings.timestamp,WTRReadings.Reading5,WTRReadings.NodeID,Nodesettings.description " & _
                     "FROM [WGRData].[dbo].[WTRReadings] LEFT JOIN Nodesettings on Nodesettings.NodeID=WTRReadings.NodeID where WTRReadings.NodeID=" & _
-                    k & " and WTRReadings.timestamp between @StartDT and @EndDT"
+                    NodeID & " and WTRReadings.timestamp between @StartDT and @EndDT"
 
-                Dim seriesName As String = "NodeID " & k
+                Dim seriesName As String = "NodeID " & NodeID
                 ' Every caller clears the chart first, so in practice this branch is not reached
                 ' and each node is queried again.
-                If ContainsSeries("NodeID " & k) > -1 Then
-                    Chart1.Series("NodeID " & k).Enabled = True
+                If ContainsSeries("NodeID " & NodeID) > -1 Then
+                    Chart1.Series("NodeID " & NodeID).Enabled = True
                 Else
 
                     Dim objCommand1 As New SqlCommand(sSQL, objConn1)
@@ -119,13 +118,13 @@ Partial Class Graph_Diagnostic_ST
                             Chart1.ChartAreas("Default").AxisX.IntervalType = Dundas.Charting.WebControl.DateTimeIntervalType.Days
                             Chart1.Series(seriesName).MarkerColor = Chart1.Series(seriesName).Color
 
-                            Chart1.Series(seriesName).LegendText = CType(k, String) & "-" & NodeDescription
+                            Chart1.Series(seriesName).LegendText = NodeID & "-" & NodeDescription
                         ElseIf EnableTooltip = True Then
                             Chart1.Series(seriesName).Type = Dundas.Charting.WebControl.SeriesChartType.Point
                             Chart1.Series(seriesName).MarkerStyle = Dundas.Charting.WebControl.MarkerStyle.Circle
                             Chart1.Series(seriesName).MarkerSize = 4
                             Chart1.ChartAreas("Default").AxisX.IntervalType = Dundas.Charting.WebControl.DateTimeIntervalType.Days
-                            Chart1.Series(seriesName).LegendText = CType(k, String) & "-" & NodeDescription
+                            Chart1.Series(seriesName).LegendText = NodeID & "-" & NodeDescription
                             ' Shows the series name and the X value in general date format.
                             Chart1.Series(seriesName).ToolTip = "#SER;\n#VALX{g}\n"
                         End If
@@ -167,8 +166,8 @@ Partial Class Graph_Diagnostic_ST
         If Chart1.Series.Count > 0 Then Chart1.Series.RemoveAt(0)
     End Sub
     Private Sub ClearAllGraph()
-        Dim cmdLoop As Integer = 0
-        For cmdLoop = 0 To Chart1.Series.Count - 1
+        Dim i As Integer = 0
+        For i = 0 To Chart1.Series.Count - 1
 
             ' The loop bound is read once, so this runs Count times and always removes index 0
             ' while the later series shift down, which leaves the collection empty.
