@@ -13,7 +13,7 @@ Partial Public Class Diagnostic_History
     Protected Sub Update_Button_Click(ByVal sender As Object, _
         ByVal e As EventArgs) Handles Update_Button.Click
 
-        Update(CType(Session("SortField"), String), CType(Session("SortType"), String))
+        Update(Session("SortField"), Session("SortType"))
     End Sub
     Private Function IsNodeIdListValid() As Boolean
         Dim valid As Boolean
@@ -38,7 +38,6 @@ Partial Public Class Diagnostic_History
         Dim connectionString = System.Configuration.ConfigurationManager.ConnectionStrings("WGRDataConnectionString").ConnectionString
         Dim cmd As SqlCommand
         Dim sql As String = ""
-        Dim sSortfield As String = ""
         If (Sortfield1 = "") Then
             Sortfield1 = "NodeID"
         End If
@@ -49,26 +48,26 @@ Partial Public Class Diagnostic_History
         con = Nothing
         Try
             Dim nodeIds = globalObject.GetNodeList(SelectedNodeID_TextBox.Text)
-            Dim iNodeIdString As String = ""
+            Dim NodeIdParameters As String = ""
             If Not nodeIds Is Nothing Then
                 ' The placeholder names built here must match the parameters added further down.
                 ' Both loops run over the same nodeIds in the same order, so "@NodeID0" pairs with
                 ' nodeIds(0).
                 For i As Integer = 0 To nodeIds.Count - 1
-                    If iNodeIdString <> "" Then
-                        iNodeIdString += ",@NodeID" & i.ToString()
+                    If NodeIdParameters <> "" Then
+                        NodeIdParameters += ",@NodeID" & i.ToString()
                     Else
-                        iNodeIdString = "@NodeID" & i.ToString()
+                        NodeIdParameters = "@NodeID" & i.ToString()
                     End If
                 Next
 
             End If
             ' When the node list is Nothing or empty, the NodeID filter is dropped and every node
             ' in the time range is returned.
-            If iNodeIdString <> "" Then
+            If NodeIdParameters <> "" Then
                 ' Rows come back newest first. Any column sort is applied later through a
                 ' DataView.
-                sql = "Select * from WGRData.dbo.Diagnostic where NodeID in (" + iNodeIdString + ") and " + _
+                sql = "Select * from WGRData.dbo.Diagnostic where NodeID in (" + NodeIdParameters + ") and " + _
                     " Timestamp between @StartDT and " + _
                     "@EndDT ORDER by [timestamp] DESC"
 
@@ -97,8 +96,7 @@ Partial Public Class Diagnostic_History
             GridView1.DataBind()
             con.Close()
         Catch ex As Exception
-            Dim oGlobalObj As CGlobal = New CGlobal()
-            oGlobalObj.WriteToEventLog(ex.Message, EventLogEntryType.Error)
+            globalObject.WriteToEventLog(ex.Message, EventLogEntryType.Error)
             ErrorDisplay_Label.Text = "Please verify the input and try again."
             If Not con Is Nothing Then
                 con.Close()
@@ -131,7 +129,7 @@ Partial Public Class Diagnostic_History
 
         GridView1.AllowPaging = False ' This is important to export all the data to excel. Not just the current page
 
-        Update(CType(Session("SortField"), String), CType(Session("SortType"), String))
+        Update(Session("SortField"), Session("SortType"))
         GridView1.DataSource = SortDataTable(DirectCast(GridView1.DataSource, DataTable), True)
         GridView1.DataBind()
 
@@ -199,7 +197,7 @@ Partial Public Class Diagnostic_History
 
         GridView1.PageIndex = e.NewPageIndex
 
-        Update(CType(Session("SortField"), String), CType(Session("SortType"), String))
+        Update(Session("SortField"), Session("SortType"))
         GridView1.DataSource = SortDataTable(DirectCast(GridView1.DataSource, DataTable), True)
         GridView1.DataBind()
 
@@ -224,9 +222,9 @@ Partial Public Class Diagnostic_History
                 ' A page change keeps the stored direction, so moving between pages does not
                 ' reverse the order.
                 If isPageIndexChanging Then
-                    dataView.Sort = [String].Format("{0} {1}", GridViewSortExpression, GridViewSortDirection)
+                    dataView.Sort = String.Format("{0} {1}", GridViewSortExpression, GridViewSortDirection)
                 Else
-                    dataView.Sort = [String].Format("{0} {1}", GridViewSortExpression, GetSortDirection())
+                    dataView.Sort = String.Format("{0} {1}", GridViewSortExpression, GetSortDirection())
                 End If
             End If
             Return dataView
@@ -242,7 +240,7 @@ Partial Public Class Diagnostic_History
         ' The page index is read before rebinding and set again afterwards, so the user stays on
         ' the same page after sorting.
         Dim pageIndex As Integer = GridView1.PageIndex
-        Update(CType(Session("SortField"), String), CType(Session("SortType"), String))
+        Update(Session("SortField"), Session("SortType"))
         GridView1.DataSource = SortDataTable(DirectCast(GridView1.DataSource, DataTable), False)
         GridView1.DataBind()
         GridView1.PageIndex = pageIndex
@@ -258,7 +256,7 @@ Partial Public Class Diagnostic_History
 
     Private Property GridViewSortExpression() As String
         Get
-            Return CStr(IIf(ViewState("SortExpression") = Nothing, [String].Empty, ViewState("SortExpression")))
+            Return CStr(IIf(ViewState("SortExpression") = Nothing, String.Empty, ViewState("SortExpression")))
         End Get
         Set(ByVal value As String)
             ViewState("SortExpression") = value

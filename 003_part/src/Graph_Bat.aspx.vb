@@ -133,8 +133,7 @@ Partial Public Class Graph_Bat
         End If
 
         Dim TALVITRADataConnectionString As String = ConfigurationManager.ConnectionStrings("TALVITRADataConnectionString").ConnectionString
-        Dim sqlquery As [String] = ""
-        Dim kk As Integer = 0
+        Dim sqlquery As String = ""
         Dim dataseriestitle = ""
 
         Dim NodeIDList As List(Of Integer) = globalObject.GetNodeList(SelectedNodeID_TextBox.Text)
@@ -169,20 +168,20 @@ Partial Public Class Graph_Bat
 
                         Chart1.Series.Add(dataseriestitle)
 
-                        Dim OtherDT As DateTime
-                        Dim valueA As Double
+                        Dim ReadingTime As DateTime
+                        Dim Voltage As Double
 
-                        valueA = 0
+                        Voltage = 0
                         'Max 1500 data points due to scalability issue, if it goes beyond 1500 points, group results
                         If rowcount < 1500 Then
                             Do While reader.Read()
 
                                 Description = reader.Item(3)
-                                OtherDT = reader.Item(0)
-                                valueA = reader.Item(1)
+                                ReadingTime = reader.Item(0)
+                                Voltage = reader.Item(1)
 
                                 'Add x,y values
-                                Chart1.Series(dataseriestitle).Points.AddXY(OtherDT, valueA)
+                                Chart1.Series(dataseriestitle).Points.AddXY(ReadingTime, Voltage)
 
                             Loop
                         Else
@@ -197,17 +196,16 @@ Partial Public Class Graph_Bat
 
                             Loop
 
-                            Dim buckets As New Integer
-                            buckets = 99
+                            Dim buckets As Integer = 99
 
                             Dim MyCompressedBatteryVoltages As Dictionary(Of DateTime, Double)
                             MyCompressedBatteryVoltages = globalObject.GetCompressedData(MyBatteryVoltages, buckets)
 
-                            For Each _item As KeyValuePair(Of DateTime, Double) In MyCompressedBatteryVoltages
-                                OtherDT = _item.Key
-                                valueA = _item.Value
+                            For Each item As KeyValuePair(Of DateTime, Double) In MyCompressedBatteryVoltages
+                                ReadingTime = item.Key
+                                Voltage = item.Value
                                 'Add x,y values
-                                Chart1.Series(dataseriestitle).Points.AddXY(OtherDT, valueA)
+                                Chart1.Series(dataseriestitle).Points.AddXY(ReadingTime, Voltage)
                             Next
 
 
@@ -295,8 +293,7 @@ Partial Public Class Graph_Bat
                 dbConnection.Close()
             End Using
         Catch ex As Exception
-            Dim localGlobalObject As New CGlobal
-            localGlobalObject.WriteToEventLog(ex.Message, EventLogEntryType.Error)
+            globalObject.WriteToEventLog(ex.Message, EventLogEntryType.Error)
             globalObject.Log(ex.Message, "TALVITRAWebApp", "Graph_Bat.aspx.vb")
             ErrorDisplay_Label.Text = globalObject.Error_Message
         End Try
@@ -327,8 +324,7 @@ Partial Public Class Graph_Bat
                 dbConnection.Close()
             End Using
         Catch ex As Exception
-            Dim localGlobalObject As New CGlobal
-            localGlobalObject.WriteToEventLog(ex.Message, EventLogEntryType.Error)
+            globalObject.WriteToEventLog(ex.Message, EventLogEntryType.Error)
             globalObject.Log(ex.Message, "TALVITRAWebApp", "Graph_Bat.aspx.vb")
             ErrorDisplay_Label.Text = globalObject.Error_Message
         End Try

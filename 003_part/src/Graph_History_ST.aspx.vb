@@ -41,7 +41,7 @@ Partial Class Graph_History_ST
             Chart1.ChartAreas("Default").CursorY.UserEnabled = False
         End If
 
-        Chart1.CallbackStateContent = CType(3, Dundas.Charting.WebControl.CallbackStateContent)
+        Chart1.CallbackStateContent = Dundas.Charting.WebControl.CallbackStateContent.SeriesPoints Or Dundas.Charting.WebControl.CallbackStateContent.AxisScaleView
 
 
         If (AutoScale_CheckBox.Checked OrElse Not IsNumeric(Min_TextBox.Text) OrElse Not IsNumeric(Max_TextBox.Text)) Then
@@ -67,7 +67,7 @@ Partial Class Graph_History_ST
         Dim SiteID As String
         Dim NodeID As String
         Dim FilePath As String
-        Dim bCreateImage As String
+        Dim CreateImageFlag As String
         Dim StartDate As String
         Dim EndDate As String
 
@@ -90,9 +90,9 @@ Partial Class Graph_History_ST
             EndDate = (Now.Date)
         End If
 
-        bCreateImage = Context.Request.QueryString("CR")
+        CreateImageFlag = Context.Request.QueryString("CR")
 
-        If (bCreateImage = "1") Then
+        If (CreateImageFlag = "1") Then
             CreateImage(SiteID, NodeID, FilePath, StartDate, EndDate)
             Exit Sub
         End If
@@ -134,11 +134,8 @@ Partial Class Graph_History_ST
 
         Dim strConnstring As String = ConfigurationManager.ConnectionStrings("WGRDataConnectionString").ConnectionString
         Dim strSQL As String = ""
-        Dim nDeviceIDintRead As Integer = 0
         Dim NodeIDList As List(Of Integer) = globalObject.GetNodeList(SelectedNodeID_TextBox.Text)
         Const PermitRowCount As Integer = 3000
-
-        Dim NodeIDListCol As List(Of Integer) = NodeIDList
         Dim TotalRowCount As Integer = GetTotalRowCount(NodeIDList, StartDT_TextBox.Text, EndDT_TextBox.Text)
         Dim i As Integer = 0
         Dim nNodeID As Integer = 0
@@ -155,8 +152,8 @@ Partial Class Graph_History_ST
             UpdateDeviceList()
             sqlCon = New SqlClient.SqlConnection(strConnstring)
             sqlCon.Open()
-            For i = 0 To NodeIDListCol.Count - 1
-                nNodeID = NodeIDListCol(i)
+            For i = 0 To NodeIDList.Count - 1
+                nNodeID = NodeIDList(i)
                 stYFieldName = ""
 
                 Dim nDeviceIDint = Device_NodeID(nNodeID)
@@ -240,7 +237,7 @@ Partial Class Graph_History_ST
 
                 If (TotalRowCount < PermitRowCount) Then
 
-                    Chart1.Series(NodeName).Type = CType(2, Dundas.Charting.WebControl.SeriesChartType)
+                    Chart1.Series(NodeName).Type = Dundas.Charting.WebControl.SeriesChartType.Line
 
                     Chart1.Series(NodeName).ShadowOffset = 0
                     Chart1.ChartAreas("Default").AxisX.IntervalType = Dundas.Charting.WebControl.DateTimeIntervalType.Days
@@ -257,7 +254,7 @@ Partial Class Graph_History_ST
 
                     End If
                 Else
-                    Chart1.Series(NodeName).Type = CType(2, Dundas.Charting.WebControl.SeriesChartType)
+                    Chart1.Series(NodeName).Type = Dundas.Charting.WebControl.SeriesChartType.Line
                     Chart1.Series(NodeName).ShadowOffset = 0
                     Chart1.ChartAreas("Default").AxisX.IntervalType = Dundas.Charting.WebControl.DateTimeIntervalType.Days
                     Chart1.Series(NodeName).LegendText = stLegendText
@@ -332,8 +329,7 @@ Partial Class Graph_History_ST
 
             End Using
         Catch ex As Exception
-            Dim [global] As New CGlobal
-            [global].WriteToEventLog(ex.Message, EventLogEntryType.Error)
+            globalObject.WriteToEventLog(ex.Message, EventLogEntryType.Error)
             ErrorDisplay_Label.Text = globalObject.Error_Message
             globalObject.Log(ex.Message, "WGRWebApp", "Graph.aspx.vb")
         End Try
@@ -376,8 +372,7 @@ Partial Class Graph_History_ST
 
             End Using
         Catch ex As Exception
-            Dim [global] As New CGlobal
-            [global].WriteToEventLog(ex.Message, EventLogEntryType.Error)
+            globalObject.WriteToEventLog(ex.Message, EventLogEntryType.Error)
             ErrorDisplay_Label.Text = globalObject.Error_Message
             globalObject.Log(ex.Message, "WGRWebApp", "Graph.aspx.vb")
         End Try
@@ -493,14 +488,12 @@ Partial Class Graph_History_ST
         Dim i As Integer = 0
         Dim nNodeID As Integer
         Dim NodeIDList As List(Of Integer) = globalObject.GetNodeList(SelectedNodeID_TextBox.Text)
-
-        Dim NodeIDListCol As List(Of Integer) = NodeIDList
         Dim stNodeName As String = ""
 
         Dim nSeriesIndex As Integer = -1
 
-        For i = 0 To NodeIDListCol.Count - 1
-            nNodeID = NodeIDListCol(i)
+        For i = 0 To NodeIDList.Count - 1
+            nNodeID = NodeIDList(i)
             stNodeName = "NodeID " & nNodeID
 
             nSeriesIndex = ContainsSeries(stNodeName)
@@ -595,7 +588,7 @@ Partial Class Graph_History_ST
             Exit Sub
         End If
         xRecordTime = DateTime.FromOADate(point.XValue)
-        Dim nYValue As Double = point.YValues(0).ToString()
+        Dim nYValue As Double = point.YValues(0)
         Chart1.Titles("Title2").Text = "Selected Data Point=" & result.Series.Name & ";" & xRecordTime.ToString() & "; " & (String.Format("{0:n2}", nYValue))
 
 

@@ -24,7 +24,7 @@ Partial Class Graph_temp
             Else
                 Chart1.ChartAreas("Default").CursorY.UserEnabled = False
             End If
-            Chart1.CallbackStateContent = CType(3, CallbackStateContent)
+            Chart1.CallbackStateContent = CallbackStateContent.SeriesPoints Or CallbackStateContent.AxisScaleView
             If (AutoScale_CheckBox.Checked = True) Then
                 Chart1.ChartAreas("Default").AxisY.Minimum = System.Double.NaN
                 Chart1.ChartAreas("Default").AxisY.Maximum = System.Double.NaN
@@ -43,7 +43,7 @@ Partial Class Graph_temp
         Dim FilePath As String
         Dim StartDate As String
         Dim EndDate As String
-        Dim ICreatImage As String
+        Dim CreateImageFlag As String
         SiteID = Context.Request.QueryString("SID")
         NodeID = Context.Request.QueryString("NID")
         FilePath = Context.Request.QueryString("FP")
@@ -65,8 +65,8 @@ Partial Class Graph_temp
         If (EndDate = "") Then
             EndDate = Now.Date
         End If
-        ICreatImage = Context.Request.QueryString("CR")
-        If (ICreatImage = "1") Then
+        CreateImageFlag = Context.Request.QueryString("CR")
+        If (CreateImageFlag = "1") Then
             CreateImage(SiteID, NodeID, FilePath, StartDate, EndDate)
 
         End If
@@ -112,13 +112,10 @@ Partial Class Graph_temp
             Return
         End If
 
-        Dim connWGRDATA As SqlConnection
         Dim connectionString = ConfigurationManager.ConnectionStrings("WGRDataConnectionString").ConnectionString
         Dim sql As String = ""
-        Dim NodeCount As Integer = 0
         Dim NodeName As String = ""
         Dim DataTime As DateTime
-        Dim NodeYValue As Double
 
         'Read the readings one node at a time
         'Get the data from Node_status_and_Health table
@@ -129,14 +126,14 @@ Partial Class Graph_temp
         Dim counter1 As Integer
         counter1 = 0
         Dim CurrentNodeId As Integer = 0
-        Dim connWGRDATA_NEW As SqlConnection = Nothing
+        Dim connWGRDATA As SqlConnection = Nothing
         Dim AllData_RawGraph As Dictionary(Of DateTime, Double) = New Dictionary(Of DateTime, Double)()
         Dim SeriesName As String
         Dim seriesFound As Integer
 
         Try
-            connWGRDATA_NEW = New SqlConnection(connectionString)
-            connWGRDATA_NEW.Open()
+            connWGRDATA = New SqlConnection(connectionString)
+            connWGRDATA.Open()
 
             For counter1 = 0 To OrderedTemp_list.Count - 1
 
@@ -150,13 +147,13 @@ Partial Class Graph_temp
                 End If
 
                 NodeName = ""
-                Dim command_New As SqlCommand = New SqlCommand(sql, connWGRDATA_NEW)
-                command_New.Parameters.AddWithValue("@StartDT", CDate(StartDT_TextBox.Text))
-                command_New.Parameters.AddWithValue("@EndDT", CDate(EndDT_TextBox.Text))
-                Dim reader_NEW As SqlDataReader = command_New.ExecuteReader
+                Dim command As SqlCommand = New SqlCommand(sql, connWGRDATA)
+                command.Parameters.AddWithValue("@StartDT", CDate(StartDT_TextBox.Text))
+                command.Parameters.AddWithValue("@EndDT", CDate(EndDT_TextBox.Text))
+                Dim reader As SqlDataReader = command.ExecuteReader
 
-                If (reader_NEW.HasRows = False) Then
-                    reader_NEW.Close()
+                If (reader.HasRows = False) Then
+                    reader.Close()
                     Continue For
                 End If
 
@@ -164,18 +161,18 @@ Partial Class Graph_temp
 
                 Dim yvalue As Double = 0.0
                 If TotalRowCount < 1500 Then
-                    While reader_NEW.Read()
-                        NodeName = CStr(reader_NEW(3))
-                        DataTime = CType(reader_NEW(0), DateTime)
-                        yvalue = CType(reader_NEW(1), Double)
+                    While reader.Read()
+                        NodeName = CStr(reader(3))
+                        DataTime = CType(reader(0), DateTime)
+                        yvalue = CType(reader(1), Double)
                         Chart1.Series(SeriesName).Points.AddXY(DataTime, yvalue)
                     End While
                 Else
                     AllData_RawGraph.Clear()
-                    While reader_NEW.Read()
-                        NodeName = CStr(reader_NEW(3))
-                        If Not AllData_RawGraph.ContainsKey(CType(reader_NEW(0), DateTime)) Then
-                            AllData_RawGraph.Add(CType(reader_NEW(0), DateTime), CType(reader_NEW(1), Double))
+                    While reader.Read()
+                        NodeName = CStr(reader(3))
+                        If Not AllData_RawGraph.ContainsKey(CType(reader(0), DateTime)) Then
+                            AllData_RawGraph.Add(CType(reader(0), DateTime), CType(reader(1), Double))
                         End If
                     End While
                     Dim PointsNeeded As Integer = 99
@@ -191,7 +188,7 @@ Partial Class Graph_temp
 
                 Dim bToolTip As Boolean = Tooltip_CheckBox.Checked
                 If TotalRowCount < 1500 Then
-                    Chart1.Series(SeriesName).Type = CType(2, SeriesChartType)
+                    Chart1.Series(SeriesName).Type = SeriesChartType.Line
 
                     Chart1.ChartAreas("Default").AxisX.IntervalType = DateTimeIntervalType.Days
                     Chart1.Series(SeriesName).MarkerStyle = MarkerStyle.Circle
@@ -205,7 +202,7 @@ Partial Class Graph_temp
 
 
                 Else
-                    Chart1.Series(SeriesName).Type = CType(2, SeriesChartType)
+                    Chart1.Series(SeriesName).Type = SeriesChartType.Line
                     Chart1.Series(SeriesName).ShadowOffset = 0
                     Chart1.ChartAreas("Default").AxisX.IntervalType = DateTimeIntervalType.Days
                     Chart1.Series(SeriesName).LegendText = CStr(CurrentNodeId) + "-" + NodeName
@@ -218,16 +215,16 @@ Partial Class Graph_temp
 
                 Chart1.Series(SeriesName).XValueType = ChartValueTypes.DateTime
                 'Clean Up
-                reader_NEW.Close()
-                command_New = Nothing
+                reader.Close()
+                command = Nothing
 
 
             Next
 
-            connWGRDATA_NEW.Close()
+            connWGRDATA.Close()
         Catch ex As Exception
-            If Not (connWGRDATA_NEW Is Nothing) Then
-                connWGRDATA_NEW.Close()
+            If Not (connWGRDATA Is Nothing) Then
+                connWGRDATA.Close()
             End If
             globalObject.WriteToEventLog(ex.Message, EventLogEntryType.Error)
             globalObject.Log(ex.Message, "WGRWebApp", "Graph_Temp.aspx.vb")
@@ -238,12 +235,11 @@ Partial Class Graph_temp
 
     Private Function NodeOrderlist(ByVal NodeIDListCol As List(Of Int32), ByVal stDatetime As String, ByVal edDatetime As String) As List(Of Int32)
         Dim i As Integer = 0
-        Dim ssSql As New System.Text.StringBuilder
-        Dim isSql As Integer = 0
-        For i = isSql To NodeIDListCol.Count - 1
-            ssSql.Append(NodeIDListCol.Item(i))
+        Dim delimitedList As New System.Text.StringBuilder
+        For i = 0 To NodeIDListCol.Count - 1
+            delimitedList.Append(NodeIDListCol.Item(i))
             If i < NodeIDListCol.Count - 1 Then
-                ssSql.Append(",")
+                delimitedList.Append(",")
             End If
         Next
 
@@ -251,7 +247,6 @@ Partial Class Graph_temp
 
         Dim sql As String = ""
         Dim NodeList As New List(Of Int32)
-        Dim globalObj As CGlobal
 
         sql = "IF EXISTS(SELECT TABLE_NAME FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = '#tmptable33') DROP TABLE #tmptable33 " & _
             "SELECT     NodeID, MAX([timestamp]) AS [timestamp] into #tmptable33 FROM wgrdata.dbo.Node_Status_and_Health where timestamp between @StartDT and @EndDT " & _
@@ -259,7 +254,7 @@ Partial Class Graph_temp
             "select Node_Status_and_Health.nodeid, #tmptable33.timestamp,  wgrdata.dbo.Node_Status_and_Health.Temperature " & _
             "from #tmptable33 INNER join wgrdata.dbo.Node_Status_and_Health ON wgrdata.dbo.Node_Status_and_Health.nodeID = #tmptable33.nodeid And " & _
             "wgrdata.dbo.Node_Status_and_Health.timestamp=#tmptable33.timestamp " & _
-            "where Node_Status_and_Health.NodeID in (" + ssSql.ToString() + ") " & _
+            "where Node_Status_and_Health.NodeID in (" + delimitedList.ToString() + ") " & _
             " order by Node_Status_and_Health.Temperature DESC"
         Try
             Using connWGRDATA As SqlConnection = New SqlConnection(connectionString)
@@ -283,8 +278,7 @@ Partial Class Graph_temp
 
         Catch ex As Exception
 
-            globalObj = New CGlobal
-            globalObj.WriteToEventLog(ex.Message, EventLogEntryType.Error)
+            globalObject.WriteToEventLog(ex.Message, EventLogEntryType.Error)
             globalObject.Log(ex.Message, "WGRWebApp", "Graph_Temp.aspx.vb")
             ErrorDisplay_Label.Text = globalObject.Error_Message
         End Try
@@ -329,7 +323,7 @@ Partial Class Graph_temp
     Private Function ContainsSeries(ByVal SeriesName As String) As Integer
 
         Dim i As Integer = 0
-        For i = i To Chart1.Series.Count - 1
+        For i = 0 To Chart1.Series.Count - 1
 
             If (Chart1.Series(i).Name = SeriesName) Then
                 Return i
@@ -364,7 +358,7 @@ Partial Class Graph_temp
     Private Sub ClearAllGraph()
 
         Dim counter As Integer = 0
-        For counter = counter To Chart1.Series.Count - 1
+        For counter = 0 To Chart1.Series.Count - 1
             Chart1.Series.RemoveAt(0)
         Next
 
@@ -426,7 +420,7 @@ Partial Class Graph_temp
 
         If Not (result Is Nothing) And (result.PointIndex <> -1) Then
 
-            Dim clickTime As DateTime = CType(Nothing, DateTime)
+            Dim clickTime As DateTime
             Dim clickedSeries As Series = result.Series
 
             If Not (clickedSeries Is Nothing) Then
