@@ -98,7 +98,6 @@ Partial Class NodeConfig
         Dim constr As String = ConfigurationManager.ConnectionStrings("WGRDataConnectionString").ConnectionString
         Dim cmdstr As String = ""
         Dim CurrentNodeIDList As List(Of Integer)
-        Dim tempresult
         Dim con As SqlConnection = Nothing
         Dim cmd As SqlCommand
         Dim i As Integer
@@ -117,22 +116,22 @@ Partial Class NodeConfig
                     ' nodes in the list stay deleted.
                     cmdstr = "DELETE FROM [WGRData].[dbo].[Readings] where NODEID=" & NodeIDList(i)
                     cmd = New SqlCommand(cmdstr, con)
-                    tempresult = cmd.ExecuteScalar()
+                    cmd.ExecuteScalar()
                     cmd = Nothing
                     cmdstr = "DELETE FROM [WGRData].[dbo].[WTRReadings] where NODEID=" & NodeIDList(i)
                     cmd = New SqlCommand(cmdstr, con)
-                    tempresult = cmd.ExecuteScalar()
+                    cmd.ExecuteScalar()
                     cmd = Nothing
                     cmdstr = "DELETE FROM [WGRData].[dbo].[NodeStatus] where NODEID=" & NodeIDList(i)
                     cmd = New SqlCommand(cmdstr, con)
-                    tempresult = cmd.ExecuteScalar()
+                    cmd.ExecuteScalar()
                     cmd = Nothing
                     cmdstr = "DELETE FROM [WGRData].[dbo].[Diagnostic] where NODEID=" & NodeIDList(i)
                     cmd = New SqlCommand(cmdstr, con)
-                    tempresult = cmd.ExecuteScalar()
+                    cmd.ExecuteScalar()
                     cmdstr = "DELETE FROM [WGRData].[dbo].[NodeSettings] where NODEID=" & NodeIDList(i)
                     cmd = New SqlCommand(cmdstr, con)
-                    tempresult = cmd.ExecuteScalar()
+                    cmd.ExecuteScalar()
                     globalObject.Log("NodeID " & NodeIDList(i) & " deleted.", "NodeConfig_Trace", "")
                 End If
             Next
@@ -178,11 +177,11 @@ Partial Class NodeConfig
 
         ' Rows rebuilt from view state on a postback carry no data item to read.
         If (e.Row.RowType = DataControlRowType.DataRow AndAlso e.Row.DataItem IsNot Nothing) Then
-            Dim NodeConfigDetailtempstr As String = GetNodeConfigDetails(DataBinder.Eval(e.Row.DataItem, "NodeID"))
+            Dim NodeConfigDetail As String = GetNodeConfigDetails(DataBinder.Eval(e.Row.DataItem, "NodeID"))
             ' These are substring tests taken in order, and the first hit wins. "WTRTYPE=50" would
             ' match the first branch and show 0 to 5. An empty detail string, for a node not in
             ' NodeList, always falls through to the row's own MinValue and MaxValue.
-            If (NodeConfigDetailtempstr <> "" And NodeConfigDetailtempstr.Contains("WTRTYPE=5")) Then
+            If (NodeConfigDetail <> "" And NodeConfigDetail.Contains("WTRTYPE=5")) Then
                 myLabel = CType(e.Row.FindControl("lblMin"), Label)
                 If (myLabel IsNot Nothing) Then
                     myLabel.Text = "0"
@@ -191,7 +190,7 @@ Partial Class NodeConfig
                 If (myLabel1 IsNot Nothing) Then
                     myLabel1.Text = "5"
                 End If
-            ElseIf (NodeConfigDetailtempstr <> "" And NodeConfigDetailtempstr.Contains("WTRTYPE=10")) Then
+            ElseIf (NodeConfigDetail <> "" And NodeConfigDetail.Contains("WTRTYPE=10")) Then
                 myLabel = CType(e.Row.FindControl("lblMin"), Label)
                 If (myLabel IsNot Nothing) Then
                     myLabel.Text = "0"
@@ -200,7 +199,7 @@ Partial Class NodeConfig
                 If (myLabel1 IsNot Nothing) Then
                     myLabel1.Text = "10"
                 End If
-            ElseIf (NodeConfigDetailtempstr <> "" And NodeConfigDetailtempstr.Contains("WTRTYPE=20")) Then
+            ElseIf (NodeConfigDetail <> "" And NodeConfigDetail.Contains("WTRTYPE=20")) Then
                 myLabel = CType(e.Row.FindControl("lblMin"), Label)
                 If (myLabel IsNot Nothing) Then
                     myLabel.Text = "0"
@@ -249,18 +248,18 @@ Partial Class NodeConfig
     ''' </summary>
     Protected Sub GridView1_RowUpdated(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewUpdatedEventArgs) Handles GridView1.RowUpdated
         Dim count As Integer
-        Dim NodeID As String = ""
+        Dim NodeValues As String = ""
         For count = 0 To e.OldValues.Count - 1 Step 1
-            If (NodeID = "") Then
-                NodeID = e.NewValues(count)
+            If (NodeValues = "") Then
+                NodeValues = e.NewValues(count)
             Else
-                NodeID = NodeID & ";" & e.NewValues(count)
+                NodeValues = NodeValues & ";" & e.NewValues(count)
             End If
         Next
-        If (NodeID.Contains(",")) Then
+        If (NodeValues.Contains(",")) Then
             ErrorDisplay_Label.Text = globalObject.Error_Message
         Else
-            globalObject.Log("NodeID value after update: " + NodeID, "NodeConfig_Trace", "")
+            globalObject.Log("NodeID value after update: " + NodeValues, "NodeConfig_Trace", "")
         End If
 
     End Sub
@@ -271,15 +270,15 @@ Partial Class NodeConfig
     ''' </summary>
     Protected Sub GridView1_RowUpdating(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewUpdateEventArgs) Handles GridView1.RowUpdating
         Dim count As Integer
-        Dim NodeID As String = ""
+        Dim NodeValues As String = ""
         For count = 0 To e.OldValues.Count - 1 Step 1
-            If (NodeID = "") Then
-                NodeID = e.OldValues(count)
+            If (NodeValues = "") Then
+                NodeValues = e.OldValues(count)
             Else
-                NodeID = NodeID & ";" & e.OldValues(count)
+                NodeValues = NodeValues & ";" & e.OldValues(count)
             End If
         Next
-        globalObject.Log("NodeID value before update: " + NodeID, "NodeConfig_Trace", "")
+        globalObject.Log("NodeID value before update: " + NodeValues, "NodeConfig_Trace", "")
     End Sub
 
     ''' <summary>
@@ -287,7 +286,7 @@ Partial Class NodeConfig
     ''' filled only when a row is read.
     ''' </summary>
     Private Function GetNodeConfigData(ByVal NodeID As Integer, ByRef NodeInfo1 As CGlobal.NodeInfo) As String
-        Dim spStr As String = ""
+        Dim NodeConfigText As String = ""
         Dim constr As String = ConfigurationManager.ConnectionStrings("WGRDataConnectionString").ConnectionString
         Dim cmdstr As String = "SELECT [NodeID],[Description],[SampleRateSec],[Units],[MinValue],[MaxValue], [LCL],[UCL],[SMSAlarm],[LCL_Tripped],[UCL_Tripped], [Excursion_Limit] " + _
                 " FROM [WGRData].[dbo].[NodeSettings] where NodeID=" + CStr(NodeID)
@@ -299,10 +298,9 @@ Partial Class NodeConfig
             Dim cmd As New SqlCommand(cmdstr, con)
             ' Execute the command.
             reader = cmd.ExecuteReader()
-            Dim result As Boolean = False
             'Read the result set returned by the command object.
             While reader.Read()
-                spStr = reader.Item(0) & ";" & reader.Item(1) & ";" & reader.Item(2) & ";" & reader.Item(3) _
+                NodeConfigText = reader.Item(0) & ";" & reader.Item(1) & ";" & reader.Item(2) & ";" & reader.Item(3) _
                 & ";" & reader.Item(4) & ";" & reader.Item(5) & ";" & reader.Item(6) & ";" & reader.Item(7) & ";" & reader.Item(8) & ";" & reader.Item(9) & ";" & reader.Item(10) & ";" & reader.Item(11)
                 NodeInfo1.NodeID = NodeID
                 NodeInfo1.MinValue = reader.Item(4)
@@ -315,7 +313,7 @@ Partial Class NodeConfig
             globalObject.Log(e.Message, "WGRWebApp", "Nodeconfig.aspx.vb")
             ErrorDisplay_Label.Text = globalObject.Error_Message
         End Try
-        GetNodeConfigData = spStr
+        GetNodeConfigData = NodeConfigText
     End Function
 
 

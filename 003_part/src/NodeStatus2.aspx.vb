@@ -38,11 +38,8 @@ Partial Public Class NodeStatus2
     End Function
 
     Private Sub Update()
-        Dim strConnecString As String = System.Configuration.ConfigurationManager.ConnectionStrings("WGRDataConnectionString").ConnectionString
-        Dim strConnecStringInsert As String
+        Dim connectionString As String = System.Configuration.ConfigurationManager.ConnectionStrings("WGRDataConnectionString").ConnectionString
         Dim sql As String = ""
-        Dim strTmp As String
-        strTmp = ""
 
         Dim strNodeIdsArray() As String = SelectedNodeID_TextBox.Text.Split(",")
         ' One parameter per listed ID, e.g. "3, 7,12" gives @NodeID0..@NodeID2 bound to "3", "7",
@@ -59,7 +56,7 @@ Partial Public Class NodeStatus2
         " ORDER by Nodestatus.NodeID ASC"
 
         Try
-            Using connect As New SqlConnection(strConnecString)
+            Using connect As New SqlConnection(connectionString)
                 connect.Open()
 
 
@@ -123,18 +120,17 @@ Partial Public Class NodeStatus2
         Dim htmlWrite As New HtmlTextWriter(stringWrite)
         GridView1.RenderControl(htmlWrite)
         Response.Write(stringWrite.ToString())
-        Response.[End]()
+        Response.End()
         GridView1.AllowPaging = True
     End Sub
 
     Private Sub FillNodeList()
-        Dim strConnecString As String = System.Configuration.ConfigurationManager.ConnectionStrings("WGRDataConnectionString").ConnectionString
-        Dim strConnecStringInsert As String
+        Dim connectionString As String = System.Configuration.ConfigurationManager.ConnectionStrings("WGRDataConnectionString").ConnectionString
         Dim sql As String = ""
         Dim strTmp As String
         strTmp = ""
         sql = "SELECT [NodeID],[description] FROM [WGRData].[dbo].[Nodesettings]"
-        Using connect As New SqlConnection(strConnecString)
+        Using connect As New SqlConnection(connectionString)
             connect.Open()
 
             Dim comd As New SqlClient.SqlCommand(sql, connect)

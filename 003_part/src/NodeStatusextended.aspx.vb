@@ -43,7 +43,7 @@ Public Class NodeStatus1
 
         If SelectedNodeID_TextBox.Text <> "" Then
 
-            Dim components As String() = SelectedNodeID_TextBox.Text.Split(New Char() {","c})
+            Dim components As String() = SelectedNodeID_TextBox.Text.Split(","c)
 
             Dim Elem As String = ""
             ' A trailing comma leaves an empty last element, so "3,7," is rejected while "3,7"
@@ -92,9 +92,6 @@ Public Class NodeStatus1
             NodeListStr = "0"
         End If
 
-        Dim filter As String
-        filter = ""
-
         ' Errors shows only byte 4 of the binary Errors column, as a hex string. Rows are grouped
         ' by node, with the newest reading first within each node.
         sql = "SELECT [NodeID], [Description], [BatteryStatus], [Temperature], [TimeStamp], [Expr1], [Expr2], sys.fn_varbintohexstr(substring(wgrdata.dbo.WTRNode_Status_and_Health.Errors,4,1)) AS Errors " & _
@@ -129,8 +126,6 @@ Public Class NodeStatus1
             End Using
 
         Catch ex As Exception
-
-            Dim globalObject As New CGlobal
 
             globalObject.WriteToEventLog(ex.Message, EventLogEntryType.Error)
             ErrorDisplay_Label.Text = ex.Message
@@ -216,9 +211,9 @@ Public Class NodeStatus1
     Protected Sub AddNode_Button_Click(sender As Object, e As EventArgs) Handles AddNode_Button.Click
         If SelectedNodeID_TextBox.Text <> "" Then
             ' Ids are appended as they are, so picking a node twice lists it twice.
-            SelectedNodeID_TextBox.Text = SelectedNodeID_TextBox.Text & "," & StartNodeID_DropDownList.Text.Split(New Char() {"-"c})(0)
+            SelectedNodeID_TextBox.Text = SelectedNodeID_TextBox.Text & "," & StartNodeID_DropDownList.Text.Split("-"c)(0)
         Else
-            SelectedNodeID_TextBox.Text = StartNodeID_DropDownList.Text.Split(New Char() {"-"c})(0)
+            SelectedNodeID_TextBox.Text = StartNodeID_DropDownList.Text.Split("-"c)(0)
         End If
 
     End Sub
@@ -242,10 +237,10 @@ Public Class NodeStatus1
             NodeList = ""
 
             ' Builds the id list from every dropdown item, for example "3,7,12".
-            NodeList = StartNodeID_DropDownList.Items(0).Text.Split(New Char() {"-"c})(0)
+            NodeList = StartNodeID_DropDownList.Items(0).Text.Split("-"c)(0)
 
             For j = 1 To StartNodeID_DropDownList.Items.Count - 1 Step 1
-                NodeList = NodeList & "," & StartNodeID_DropDownList.Items(j).Text.Split(New Char() {"-"c})(0)
+                NodeList = NodeList & "," & StartNodeID_DropDownList.Items(j).Text.Split("-"c)(0)
             Next
 
             SelectedNodeID_TextBox.Text = NodeList

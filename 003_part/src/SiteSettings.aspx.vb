@@ -38,15 +38,15 @@ Public Class SMSConfig
     Protected Sub AddButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles AddButton.Click
         globalObject.Log("Enter AddButton_Click()", "WGRWebApp", "SiteSettings.aspx.vb")
         Dim connectionstring As String = System.Configuration.ConfigurationManager.ConnectionStrings("WGRDataConnectionString").ConnectionString
-        Dim receipient As String = ""
+        Dim recipient As String = ""
         ' Only an empty phone box stops the add; a box holding just spaces is inserted as typed.
         If AddTextBox.Text = "" Then
             Exit Sub
         Else
             If Name_TextBox.Text = "" Then
-                receipient = "Receipient Name"
+                recipient = "Receipient Name"
             Else
-                receipient = Name_TextBox.Text
+                recipient = Name_TextBox.Text
             End If
         End If
         Dim strSelect As String = "SELECT [Phonenum] FROM [WGRData].[dbo].[SMSRecipients]"
@@ -80,7 +80,6 @@ Public Class SMSConfig
                 Exit Sub
             End If
 
-            strSelect = String.Empty
             strSelect = "INSERT INTO [WGRData].[dbo].[SMSRecipients]" + _
                "([Phonenum],[Description], [Email])" + _
                "VALUES(@Phonenum,@Description,@Email)"
@@ -88,9 +87,9 @@ Public Class SMSConfig
                 sqlConnection1.Open()
                 Dim myCommand1 As New SqlClient.SqlCommand(strSelect, sqlConnection1)
                 myCommand1.Parameters.AddWithValue("@Phonenum", AddTextBox.Text)
-                myCommand1.Parameters.AddWithValue("@Description", receipient)
+                myCommand1.Parameters.AddWithValue("@Description", recipient)
                 myCommand1.Parameters.AddWithValue("@Email", Email_TextBox.Text)
-                Dim myReturnValue As Object = myCommand1.ExecuteScalar()
+                myCommand1.ExecuteScalar()
                 sqlConnection1.Close()
             End Using
             ' Rebinding is needed so the new recipient appears in this same response.
@@ -99,8 +98,7 @@ Public Class SMSConfig
         Catch ex As Exception
             ' Only the exception message reaches the event log; the user sees a generic prompt
             ' instead.
-            Dim oWinServiceEventLog As CGlobal = New CGlobal()
-            oWinServiceEventLog.WriteToEventLog(ex.Message, Diagnostics.EventLogEntryType.Error)
+            globalObject.WriteToEventLog(ex.Message, Diagnostics.EventLogEntryType.Error)
             ErrorDisplay_Label.Text = "Please Verify the input and try again."
         End Try
         globalObject.Log("Exit AddButton_Click()", "WGRWebApp", "SiteSettings.aspx.vb")

@@ -67,7 +67,6 @@ Public Class Table_ST
         Dim connectionString As String = System.Configuration.ConfigurationManager.ConnectionStrings("WGRDataConnectionString").ConnectionString
         Dim i As Integer
         Dim query As String = ""
-        Dim sortedBy As String = ""
 
         If Sortfield1 = "" Then
             Sortfield1 = "NodeID"
@@ -86,7 +85,7 @@ Public Class Table_ST
         Dim NodeList As List(Of Integer)
         NodeList = globalObject.GetNodeList(SelectedNodeID_TextBox.Text)
 
-        Dim arg1 As String = ""
+        Dim NodeListStr As String = ""
         Try
 
 
@@ -94,16 +93,16 @@ Public Class Table_ST
             ' gives "in ()", which fails in SQL Server and ends in the Catch.
             For i = 0 To NodeList.Count - 1
 
-                If arg1 <> "" Then
-                    arg1 &= "," & CInt(NodeList(i))
+                If NodeListStr <> "" Then
+                    NodeListStr &= "," & NodeList(i)
                 Else
-                    arg1 = CInt(NodeList(i))
+                    NodeListStr = NodeList(i)
                 End If
 
 
             Next
 
-            query = "Select NodeID, TimeStamp,Reading3, Reading4,Reading5, [Index], Description from dbo.WTR2Readings_engValue   where NodeID in (" & arg1 & ") and  [Timestamp] between @StartDT and @EndDT ORDER by NodeID ASC,[timestamp] DESC"
+            query = "Select NodeID, TimeStamp,Reading3, Reading4,Reading5, [Index], Description from dbo.WTR2Readings_engValue   where NodeID in (" & NodeListStr & ") and  [Timestamp] between @StartDT and @EndDT ORDER by NodeID ASC,[timestamp] DESC"
 
             Using connection As New SqlConnection(connectionString)
 
@@ -138,7 +137,6 @@ Public Class Table_ST
     Protected Sub Page_Disposed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Disposed
         Session("SortField") = ""
         Session("SortType") = ""
-        Exit Sub
 
     End Sub
 
@@ -148,9 +146,9 @@ Public Class Table_ST
 
             ' By default the range is the last two hours. The date is turned into text in the
             ' server's culture.
-            StartDT_TextBox.Text = CDate(Date.Now.AddHours(-2))
+            StartDT_TextBox.Text = Date.Now.AddHours(-2)
 
-            EndDT_TextBox.Text = CDate(Date.Now)
+            EndDT_TextBox.Text = Date.Now
 
             FillNodeList()
 
@@ -162,7 +160,6 @@ Public Class Table_ST
         ' Load runs before the click handlers, so this clears only the last request's message. An
         ' error raised later in this request stays visible.
         ErrorDisplay_Label.Text = ""
-        Exit Sub
 
     End Sub
 

@@ -122,8 +122,8 @@ Partial Class admin
         ' example, "DataCollectorService:Running" gives "DataCollectorService". With no item
         ' selected nothing is done.
         If ServiceListBox.SelectedItem Is Nothing Then Exit Sub
-        Dim SlieName() As String = Split(ServiceListBox.SelectedItem.Text, ":")
-        Dim serviceName As String = SlieName(0)
+        Dim NameAndStatus() As String = Split(ServiceListBox.SelectedItem.Text, ":")
+        Dim serviceName As String = NameAndStatus(0)
 
         ' Only these two services can be controlled. Any other selection does nothing and leaves
         ' the list unchanged.
@@ -142,8 +142,8 @@ Partial Class admin
 
     Protected Sub StopButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles StopButton.Click
         If ServiceListBox.SelectedItem Is Nothing Then Exit Sub
-        Dim SlieName() As String = Split(ServiceListBox.SelectedItem.Text, ":")
-        Dim serviceName As String = SlieName(0)
+        Dim NameAndStatus() As String = Split(ServiceListBox.SelectedItem.Text, ":")
+        Dim serviceName As String = NameAndStatus(0)
 
         If (serviceName = "WGRSMSService" Or serviceName = "DataCollectorService") Then
             Dim service As ServiceController = New ServiceController(serviceName)
@@ -187,7 +187,7 @@ Partial Class admin
             sqlCmd = New SqlCommand(SQLstring, conn)
             sqlCmd.Parameters.AddWithValue("@StartDT", CDate(StartDT_TextBox.Text))
             sqlCmd.Parameters.AddWithValue("@EndDT", CDate(EndDT_TextBox.Text))
-            Dim objstr As Object = sqlCmd.ExecuteScalar
+            sqlCmd.ExecuteScalar()
             sqlCmd = Nothing
 
             ' There is no transaction, so Readings rows deleted above stay deleted if this
@@ -196,7 +196,7 @@ Partial Class admin
             Dim sqlCmd1 As SqlCommand = New SqlCommand(SQLstring, conn)
             sqlCmd1.Parameters.AddWithValue("@StartDT", CDate(StartDT_TextBox.Text))
             sqlCmd1.Parameters.AddWithValue("@EndDT", CDate(EndDT_TextBox.Text))
-            Dim objstr1 As Object = sqlCmd1.ExecuteScalar
+            sqlCmd1.ExecuteScalar()
             sqlCmd1 = Nothing
 
             conn.Close()
