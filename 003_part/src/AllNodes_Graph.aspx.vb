@@ -100,11 +100,9 @@ Partial Class AllNodes_Graph
             ' Create the series and populate it with the returned data
             Chart1.Series.Add(SeriesName)
             Dim myValue As Double = 0.0
-            Dim myNodeID As String = ""
 
             While myReader.Read()
                 myData = CType(myReader(2), String)
-                myNodeID = CType(myReader(2), String)
                 myTime = CDate(myReader(0))
                 myValue = CDbl(myReader(1))
                 Chart1.Series(SeriesName).Points.AddXY(myTime, myValue)

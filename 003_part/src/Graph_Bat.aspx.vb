@@ -304,7 +304,7 @@ Partial Public Class Graph_Bat
     Private Sub FillNodeList()
         Dim TALVITRADataConnectionString As String = ConfigurationManager.ConnectionStrings("TALVITRADataConnectionString").ConnectionString
         Dim sqlquery As String = ""
-        Dim dataseriestitle = ""
+        Dim listItem = ""
         sqlquery = "SELECT [NodeID],[description] FROM [TALVITRAData].[dbo].[Nodesettings]"
 
         Try
@@ -318,8 +318,8 @@ Partial Public Class Graph_Bat
                 End If
 
                 Do While sqlreader.Read()
-                    dataseriestitle = sqlreader.Item(0) & "-" & sqlreader.Item(1)
-                    StartNodeID_DropDownList.Items.Add(dataseriestitle)
+                    listItem = sqlreader.Item(0) & "-" & sqlreader.Item(1)
+                    StartNodeID_DropDownList.Items.Add(listItem)
                 Loop
                 dbConnection.Close()
             End Using
