@@ -113,7 +113,6 @@ Partial Class admin
         If LogFilesListBox.SelectedItem Is Nothing Then Exit Sub
         Dim fileName As String = LogFilesListBox.SelectedItem.Text
         Response.Write("<script>window.open('log/" & fileName & "', 'title', 'scrollbars=1,toolbar=no,menubar=no');</script>")
-        LogFilesListBox.Items.Clear()
         RefreshPage()
     End Sub
 
@@ -135,7 +134,6 @@ Partial Class admin
             If (service.Status = ServiceControllerStatus.Stopped) Then
                 service.Start()
             End If
-            ServiceListBox.Items.Clear()
             RefreshPage()
         End If
     End Sub
@@ -150,7 +148,6 @@ Partial Class admin
             If (service.Status = ServiceControllerStatus.Running) Then
                 service.Stop()
             End If
-            ServiceListBox.Items.Clear()
             RefreshPage()
         End If
     End Sub
@@ -164,7 +161,6 @@ Partial Class admin
             fi.Delete()
         End If
 
-        LogFilesListBox.Items.Clear()
         RefreshPage()
     End Sub
 
