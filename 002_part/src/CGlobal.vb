@@ -558,6 +558,16 @@ Public Class CGlobal
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The full path of RelativePath (backslashes allowed) under Folder, or Nothing when it would
+    ''' lie outside Folder.
+    ''' </summary>
+    Function GetPathInsideFolder(ByVal Folder As String, ByVal RelativePath As String) As String
+        Dim FullPath As String = Path.GetFullPath(Path.Combine(Folder, RelativePath.Replace("\"c, Path.DirectorySeparatorChar)))
+        If Not FullPath.StartsWith(Folder, StringComparison.Ordinal) Then Return Nothing
+        Return FullPath
+    End Function
+
     Function GetNodeIDUnits(ByVal NodeID As Integer) As String
         Try
             Dim NodeDetails() As NodeInfo = GetNodeInfoListFromDB()

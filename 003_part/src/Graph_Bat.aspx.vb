@@ -104,8 +104,8 @@ Partial Public Class Graph_Bat
         End If
 
         ' The image is kept inside the site's folder: FP names a folder under it.
-        ImageFullPath = Path.GetFullPath(Path.Combine(Request.PhysicalApplicationPath, (FilePath & "\" & ImageFileName).Replace("\"c, Path.DirectorySeparatorChar)))
-        If Not ImageFullPath.StartsWith(Request.PhysicalApplicationPath, StringComparison.Ordinal) Then
+        ImageFullPath = globalObject.GetPathInsideFolder(Request.PhysicalApplicationPath, FilePath & "\" & ImageFileName)
+        If ImageFullPath Is Nothing Then
             Exit Sub
         End If
 

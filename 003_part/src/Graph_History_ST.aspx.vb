@@ -110,8 +110,8 @@ Partial Class Graph_History_ST
         SelectedNodeID_TextBox.Text = NodeID
         AddNode()
         ' The image is kept inside the site's folder: FP names a folder under it.
-        ImageName = Path.GetFullPath(Path.Combine(Request.PhysicalApplicationPath, (FilePath & "\" & FileName).Replace("\"c, Path.DirectorySeparatorChar)))
-        If Not ImageName.StartsWith(Request.PhysicalApplicationPath, StringComparison.Ordinal) Then
+        ImageName = globalObject.GetPathInsideFolder(Request.PhysicalApplicationPath, FilePath & "\" & FileName)
+        If ImageName Is Nothing Then
             Exit Sub
         End If
 

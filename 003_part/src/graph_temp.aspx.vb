@@ -82,8 +82,8 @@ Partial Class Graph_temp
 
         AddNode()
         ' The image is kept inside the site's folder: FP names a folder under it.
-        Dim fullFilePath As String = IO.Path.GetFullPath(IO.Path.Combine(Request.PhysicalApplicationPath, (FilePath + "\" + "NodeTemp_" + SiteID + "_" + NodeID + ".png").Replace("\"c, IO.Path.DirectorySeparatorChar)))
-        If Not fullFilePath.StartsWith(Request.PhysicalApplicationPath, StringComparison.Ordinal) Then
+        Dim fullFilePath As String = globalObject.GetPathInsideFolder(Request.PhysicalApplicationPath, FilePath + "\" + "NodeTemp_" + SiteID + "_" + NodeID + ".png")
+        If fullFilePath Is Nothing Then
             Exit Sub
         End If
 
